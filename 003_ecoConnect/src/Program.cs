@@ -30,7 +30,9 @@ namespace ecoConnect {
                     if( readyMessage.EndsWith( "READY" ) ) {
                         sWriter.WriteLine( argumentString );
                         sWriter.Flush();
-                        pipeClient.WaitForPipeDrain();
+                        if( Environment.OSVersion.Platform == PlatformID.Win32NT ) {
+                            pipeClient.WaitForPipeDrain();
+                        }
                     }
 
                     string returnCode = sReader.ReadLine();
