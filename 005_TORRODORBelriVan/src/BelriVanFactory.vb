@@ -96,6 +96,7 @@ Public Class BelriVanFactory
         Dim ex As New Exception
 
         If pString.ECIsNotEmpty Then
+            Convert._Convert_Document_To_Current_Version(pString)
             If BelriVan.Deserialize(pString, pBelriVan, ex) Then
                 Return pBelriVan
             Else

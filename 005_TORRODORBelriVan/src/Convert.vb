@@ -536,7 +536,7 @@ Friend Module Convert
             '##########################################################
             '###### rename WindowDoorUniqueID to ECTWindowDoorUniqueID #########
             '##########################################################
-            RenameXMLNode(XMLDOM, "/BelriVan/ECTGeometries/Item/ECTGeometryAreas/Item/WindowsDoors", "WindowDoorUniqueID", "ECTWindowDoorUniqueID")
+            RenameXMLNode(XMLDOM, "/BelriVan/ECTGeometries/Item/ECTGeometryAreas/Item/WindowsDoors/Item", "WindowDoorUniqueID", "ECTWindowDoorUniqueID")
 
             '##############################################################
             '###### set schema version number to actual version number#####

@@ -15,7 +15,6 @@ Imports System.Xml.Serialization
 ''' that value left at its default.
 ''' </summary>
 <Serializable()> _
-<Runtime.InteropServices.Guid("8FF8443B-7DE8-4F6C-A30B-F1FC2EE946A7")> _
 <ComClass(ECTConstructionAddonsAcustic.ClassId, ECTConstructionAddonsAcustic.InterfaceId, ECTConstructionAddonsAcustic.EventsId)> _
 Public Class ECTConstructionAddonsAcustic
 	

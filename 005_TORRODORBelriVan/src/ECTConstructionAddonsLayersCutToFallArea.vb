@@ -8,11 +8,9 @@ Imports System.Xml.Serialization
 ''' properties go to XML, so area and AreaTotal are recomputed after loading and never stored.
 ''' </summary>
 <System.Serializable()> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <Microsoft.VisualBasic.ComClass(ECTConstructionAddonsLayersCutToFallArea.ClassId, _
  ECTConstructionAddonsLayersCutToFallArea.InterfaceId, _
  ECTConstructionAddonsLayersCutToFallArea.EventsId)> _
-<System.Runtime.InteropServices.Guid("45B76810-3CE1-45D2-8A2E-08D20FB3FB18")> _
 Public Class ECTConstructionAddonsLayersCutToFallArea
 
     Private cutToFallIDField As Short

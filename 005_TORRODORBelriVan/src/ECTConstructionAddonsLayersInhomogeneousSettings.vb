@@ -7,11 +7,9 @@ Imports System.Xml.Serialization
 ''' ClassId, and changing any of the three IDs breaks registered clients.
 ''' </summary>
 <System.Serializable()> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <Microsoft.VisualBasic.ComClass(ECTConstructionAddonsLayersInhomogeneousSettings.ClassId, _
  ECTConstructionAddonsLayersInhomogeneousSettings.InterfaceId, _
  ECTConstructionAddonsLayersInhomogeneousSettings.EventsId)> _
-<System.Runtime.InteropServices.Guid("E6958025-E93A-4F7D-B50B-99BF678E775D")> _
 Public Class ECTConstructionAddonsLayersInhomogeneousSettings
 
     Private entryTypeField As ENUMEntryType

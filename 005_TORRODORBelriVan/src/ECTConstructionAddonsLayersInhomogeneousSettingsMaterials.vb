@@ -16,7 +16,6 @@ Imports ECTMaterial = TORRODOR.BelriVan.ECTMaterial
 ''' property renames its element, and older files then load that value as its default.
 ''' </summary>
 <Serializable()> _
-<Runtime.InteropServices.Guid("9778D9D8-8915-404E-B686-C4E94E0E4E7E")> _
 <ComClass(ECTConstructionAddonsLayersInhomogeneousSettingsMaterials.ClassId, ECTConstructionAddonsLayersInhomogeneousSettingsMaterials.InterfaceId, ECTConstructionAddonsLayersInhomogeneousSettingsMaterials.EventsId)> _
 Public Class ECTConstructionAddonsLayersInhomogeneousSettingsMaterials
 

@@ -8,8 +8,6 @@ Imports System.Xml.Serialization
 ''' Instances go to and from XML through the shared XmlSerializer below.
 ''' </summary>
 <System.Serializable()> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
-<System.Runtime.InteropServices.Guid("35A57C65-5CAB-4F08-980A-FE199305AF9A")> _
 <Microsoft.VisualBasic.ComClass(ECTConstructionAddonsLayersMaterial.ClassId, _
  ECTConstructionAddonsLayersMaterial.InterfaceId, _
  ECTConstructionAddonsLayersMaterial.EventsId)> _

@@ -14,7 +14,6 @@ Imports System.Xml.Serialization
 ''' older files would then load those values as 0.
 ''' </summary>
 <Serializable()> _
-<Runtime.InteropServices.Guid("B67C95BE-1676-4FEA-B156-DCA03FEA3E80")> _
 <ComClass(ECTConstructionAddonsPhysics.ClassId, ECTConstructionAddonsPhysics.InterfaceId, ECTConstructionAddonsPhysics.EventsId)> _
 Public Class ECTConstructionAddonsPhysics
 

@@ -8,8 +8,6 @@ Imports System.Runtime.InteropServices
 ''' below, or registered COM clients stop matching.
 ''' </summary>
 <Serializable()> _
-<Guid("3D178B03-C5A2-4F1F-B5A9-4C319AC62400")> _
-  <ClassInterface(ClassInterfaceType.None)> _
   <ComClass("3D178B03-C5A2-4F1F-B5A9-4C319AC62400", "5329FC09-6976-4D54-A952-5AFE21940E7B", "6C453972-1633-42D6-ACF1-D8E7795D2A5A")> _
   Public Class ECTGeometryGenericParameter
     ''' <summary>

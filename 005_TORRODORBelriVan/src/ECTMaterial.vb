@@ -185,7 +185,7 @@ Public Class ECTMaterial
             lExists = False
             For i As Integer = 0 To UBound(Addons.Types)
                 ' Reference comparison: a different instance with equal content is still appended.
-                If Addons.Types(i) Is pMaterialType Then
+                If Addons.Types(i) = pMaterialType Then
                     lExists = True
                     Exit For
                 End If

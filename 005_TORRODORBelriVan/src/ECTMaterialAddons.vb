@@ -162,7 +162,7 @@ Public Class ECTMaterialAddons
             For i As Integer = 0 To Types.Length - 1
                 ' Reference test, as in AddMaterialType; instances from a deserialized copy never
                 ' match ones held before.
-                If Types(i) Is pType Then
+                If Types(i) = pType Then
                     Return True
                 End If
             Next

@@ -4,9 +4,6 @@ Option Strict On
 ''' must match ClassId.
 ''' </summary>
 <Serializable(), _
-System.Runtime.InteropServices.ClassInterface( _
-    System.Runtime.InteropServices.ClassInterfaceType.None), _
-System.Runtime.InteropServices.Guid("3DC41655-6005-4A07-8DC2-85A1033DB78C"), _
 Microsoft.VisualBasic.ComClass(ECTPolygonPoint.ClassId, ECTPolygonPoint.InterfaceId, _
 ECTPolygonPoint.EventsId)> _
 Public Class ECTPolygonPoint

@@ -11,8 +11,6 @@ Imports System.Runtime.InteropServices
 ''' registered against the old values.
 ''' </summary>
 <Serializable(), _
-Guid("0259A6EE-2800-4310-BCE2-F5DC2FD4B41B"), _
-ClassInterface(ClassInterfaceType.None), _
 ComClass("0259A6EE-2800-4310-BCE2-F5DC2FD4B41B", "A5FC06B8-1B14-4DF0-B614-02F77FFD1091","790A64A5-F0FD-4D6F-9FE1-D9AFCEB2F76F")> _
 Public Class ECTThermalBridge
 

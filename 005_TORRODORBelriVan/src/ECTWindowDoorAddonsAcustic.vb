@@ -3,9 +3,6 @@
 ''' must match ClassId.
 ''' </summary>
 <Serializable(), _
-System.Runtime.InteropServices.ClassInterface( _
-    System.Runtime.InteropServices.ClassInterfaceType.None), _
-System.Runtime.InteropServices.Guid("5BE7C58B-B62D-4938-8A28-19FC8962899B"), _
 Microsoft.VisualBasic.ComClass(ECTWindowDoorAddonsAcustic.ClassId, ECTWindowDoorAddonsAcustic.InterfaceId, _
 ECTWindowDoorAddonsAcustic.EventsId)> _
 Public Class ECTWindowDoorAddonsAcustic

@@ -3,9 +3,6 @@
 ''' outline polygon. The Guid attribute here must stay equal to ClassId below.
 ''' </summary>
 <Serializable(), _
-System.Runtime.InteropServices.ClassInterface( _
-    System.Runtime.InteropServices.ClassInterfaceType.None), _
-System.Runtime.InteropServices.Guid("20036A45-0BD9-4455-B115-0ED6D33C9D88"), _
 Microsoft.VisualBasic.ComClass(ECTWindowDoorAddonsBodyMaterial.ClassId, ECTWindowDoorAddonsBodyMaterial.InterfaceId, _
 ECTWindowDoorAddonsBodyMaterial.EventsId)> _
 Public Class ECTWindowDoorAddonsBodyMaterial

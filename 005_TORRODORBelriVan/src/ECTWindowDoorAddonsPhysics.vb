@@ -3,9 +3,6 @@
 ''' must match ClassId.
 ''' </summary>
 <Serializable(), _
-System.Runtime.InteropServices.ClassInterface( _
-    System.Runtime.InteropServices.ClassInterfaceType.None), _
-System.Runtime.InteropServices.Guid("34885B47-73D6-4D0E-AE3C-1949C1A0E947"), _
 Microsoft.VisualBasic.ComClass(ECTWindowDoorAddonsPhysics.ClassId, ECTWindowDoorAddonsPhysics.InterfaceId, _
 ECTWindowDoorAddonsPhysics.EventsId)> _
 Public Class ECTWindowDoorAddonsPhysics
