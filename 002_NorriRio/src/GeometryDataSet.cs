@@ -1,6 +1,8 @@
 using System;
+using System.Collections;
 using System.Data;
 using System.Linq;
+using System.Windows.Media.Media3D;
 
 namespace GeometryDB
 {
@@ -59,6 +61,18 @@ namespace GeometryDB
         {
             var pairs = (tags ?? "").Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries).Where(p => !p.StartsWith(key + "="));
             return string.Concat(pairs.Select(p => p + ";")) + key + "=" + value + ";";
+        }
+
+        /// <summary>
+        /// Reads a stored Triangs3D or Points3D value: point lists separated by ';', points by
+        /// spaces, each point as invariant "x,y,z". The items are Point3DCollections.
+        /// </summary>
+        public ArrayList DeSerializePoint3DCollectionArrayList(string value)
+        {
+            ArrayList list = new ArrayList();
+            foreach (string points in value.Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries))
+                list.Add(new Point3DCollection(points.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries).Select(Point3D.Parse)));
+            return list;
         }
 
         /// <summary>

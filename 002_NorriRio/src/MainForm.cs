@@ -1,8 +1,10 @@
 using System;
 using System.Data;
 using System.Drawing;
+using System.Drawing.Imaging;
 using System.IO;
 using System.Windows.Forms;
+using System.Windows.Media.Media3D;
 using GeometryDB;
 
 namespace NorriRio
@@ -13,9 +15,11 @@ namespace NorriRio
     public class MainForm : Form
     {
         private Connector _connector;
+        private readonly GLGeoControl _viewer = new GLGeoControl { Dock = DockStyle.Fill };
 
         public GeometryDataSet GeoData { get; private set; }
         public string ProjectFile { get; private set; }
+        public GLGeoControl Viewer { get { return _viewer; } }
 
         public MainForm()
         {
@@ -26,7 +30,46 @@ namespace NorriRio
             file.DropDownItems.Add("Save &as...", null, delegate { SaveWithDialog(); });
             file.DropDownItems.Add("E&xit", null, delegate { Close(); });
             MainMenuStrip.Items.Add(file);
+            MainMenuStrip.Items.Add(ViewMenu());
+            Controls.Add(_viewer);
             Controls.Add(MainMenuStrip);
+        }
+
+        private ToolStripMenuItem ViewMenu()
+        {
+            ToolStripMenuItem view = new ToolStripMenuItem("&View");
+            view.DropDownItems.Add("Zoom &extents", null, delegate { _viewer.ZoomExtents(); });
+            view.DropDownItems.Add("Zoom &in", null, delegate { _viewer.ZoomIn(); });
+            view.DropDownItems.Add("Zoom &out", null, delegate { _viewer.ZoomOut(); });
+            ToolStripMenuItem rotate = new ToolStripMenuItem("&Rotate to");
+            rotate.DropDownItems.Add("Top", null, delegate { _viewer.RotateTo(new Vector3D(0, 0, 1)); });
+            rotate.DropDownItems.Add("Bottom", null, delegate { _viewer.RotateTo(new Vector3D(0, 0, -1)); });
+            rotate.DropDownItems.Add("Front", null, delegate { _viewer.RotateTo(new Vector3D(0, -1, 0)); });
+            rotate.DropDownItems.Add("Back", null, delegate { _viewer.RotateTo(new Vector3D(0, 1, 0)); });
+            rotate.DropDownItems.Add("Left", null, delegate { _viewer.RotateTo(new Vector3D(-1, 0, 0)); });
+            rotate.DropDownItems.Add("Right", null, delegate { _viewer.RotateTo(new Vector3D(1, 0, 0)); });
+            view.DropDownItems.Add(rotate);
+            view.DropDownItems.Add("&Background colour...", null, delegate
+            {
+                using (ColorDialog dlg = new ColorDialog { Color = _viewer.BackgroundColor })
+                {
+                    if (dlg.ShowDialog(this) == DialogResult.OK)
+                        _viewer.BackgroundColor = dlg.Color;
+                }
+                _viewer.Update();
+            });
+            view.DropDownItems.Add(new ToolStripMenuItem("&Axis", null, delegate { _viewer.DrawAxis = !_viewer.DrawAxis; _viewer.Update(); }) { Checked = true, CheckOnClick = true });
+            view.DropDownItems.Add(new ToolStripMenuItem("Out&lines", null, delegate { _viewer.DrawOutLines = !_viewer.DrawOutLines; _viewer.Update(); }) { Checked = true, CheckOnClick = true });
+            view.DropDownItems.Add("Save &screenshot...", null, delegate
+            {
+                using (SaveFileDialog dlg = new SaveFileDialog { Filter = "PNG image|*.png", DefaultExt = "png" })
+                {
+                    if (dlg.ShowDialog(this) == DialogResult.OK)
+                        _viewer.GrabScreenShot().Save(dlg.FileName, ImageFormat.Png);
+                }
+            });
+            view.DropDownItems.Add("OpenGL &information", null, delegate { MessageBox.Show(this, _viewer.GetGLInfo(), Text); });
+            return view;
         }
 
         /// <summary>
@@ -79,6 +122,8 @@ namespace NorriRio
         {
             GeoData = geo;
             ProjectFile = fileName;
+            _viewer.GeoData = geo;
+            _viewer.ZoomExtents();
             Text = "NorriRio - " + (geo.Projects.Count > 0 && !geo.Projects[0].IsProjectNameNull() ? geo.Projects[0].ProjectName : Path.GetFileNameWithoutExtension(fileName));
         }
 
