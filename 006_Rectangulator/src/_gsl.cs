@@ -74,17 +74,17 @@ namespace Rectangulator
 			GC.SuppressFinalize(this);
 		}
 
-		private double a;
+		internal double a;
 
-		private double b;
+		internal double b;
 
-		private double c;
+		internal double c;
 
-		private double area;
+		internal double area;
 
-		private bool isRightAngled;
+		internal bool isRightAngled;
 
-		private List<Point> pointList;
+		internal List<Point> pointList;
 	}
 
 	public class SolutionRectangle : IDisposable
