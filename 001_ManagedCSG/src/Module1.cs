@@ -55,82 +55,82 @@ internal unsafe partial class Module1
     /// ThisCall passes p0 as the object the routine acts on, so it must point to a live native
     /// object of the stated type. The same holds for every ThisCall entry below.
     /// </summary>
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void ecl(std.StreamBufferHandle* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void ecm(std.IosStream* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void ecn(std.LocaleHandle* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static sbyte* eco(std.StreamBufferHandle* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static sbyte* ecp(std.StreamBufferHandle* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static sbyte* ecq(std.StreamBufferHandle* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static sbyte* ecr(std.StreamBufferHandle* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static sbyte* ecs(std.StreamBufferHandle* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void ect(std.StreamBufferHandle* p0, nint p1);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void ecu(std.StreamBufferHandle* p0, sbyte* p1, sbyte* p2, sbyte* p3);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static sbyte* ecv(std.StreamBufferHandle* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void ecw(std.StreamBufferHandle* p0, nint p1);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void ecx(std.StreamBufferHandle* p0, sbyte* p1, sbyte* p2);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void ecx(std.StreamBufferHandle* p0, sbyte* p1, sbyte* p2, sbyte* p3);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static sbyte* ecy(std.StreamBufferHandle* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static std.IosStream* ecz(std.IosStream* p0);
@@ -138,12 +138,12 @@ internal unsafe partial class Module1
     /// <summary>
     /// p2 crosses as a single byte because of U1, matching a one-byte native bool.
     /// </summary>
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static std.LocaleHandle* eda(std.LocaleHandle* p0, std.StreamBufferHandle* p1, [MarshalAs(UnmanagedType.U1)] bool p2, nint p3);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static std.StreamBufferHandle* edb(std.StreamBufferHandle* p0);
@@ -151,17 +151,17 @@ internal unsafe partial class Module1
     /// <summary>
     /// The size is a 32-bit unsigned byte count, so requests of 4 GB or more cannot be expressed.
     /// </summary>
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void* @new(uint p0);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static int __CxxQueryExceptionSize();
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static int __CxxDetectRethrow(void* p0);
@@ -170,32 +170,32 @@ internal unsafe partial class Module1
     /// StdCall here, unlike the Cdecl exception helpers around it, so the callee clears its own
     /// arguments.
     /// </summary>
-    [DllImport("", CallingConvention = CallingConvention.StdCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.StdCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void _CxxThrowException(void* p0, _s__ThrowInfo* p1);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void __CxxUnregisterExceptionObject(void* p0, int p1);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void delete(void* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static int __CxxExceptionFilter(void* p0, void* p1, int p2, void* p3);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void edc(void* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static int __CxxRegisterExceptionObject(void* p0, void* p1);
@@ -203,48 +203,48 @@ internal unsafe partial class Module1
     /// <summary>
     /// memmove copies correctly even when source and destination overlap. p2 is a byte count.
     /// </summary>
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void* memmove(void* p0, void* p1, uint p2);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void edd(sbyte* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void ede(sbyte* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static std.exception* edf(std.exception* p0, std.exception* p1);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static std.exception* edf(std.exception* p0, sbyte** p1);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void edg(std.exception* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void edh(std._Container_base0* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void edi(std._Container_base0* p0, std._Container_base0* p1);
 
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.R8)]
@@ -255,13 +255,13 @@ internal unsafe partial class Module1
     /// misread the result. The bool parameters of eda and edm carry the same attribute for the same
     /// reason.
     /// </summary>
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.U1)]
     internal extern static bool edj(std.ios_base* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static nint edk(std.ios_base* p0);
@@ -270,87 +270,87 @@ internal unsafe partial class Module1
     /// I8 carries the full 64-bit value across the call in both directions. The two edl overloads
     /// differ only by the extra long argument.
     /// </summary>
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.I8)]
     internal extern static long edl(std.ios_base* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.I8)]
     internal extern static long edl(std.ios_base* p0, [MarshalAs(UnmanagedType.I8)] long p1);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void edm(std.IosStream* p0, nint p1, [MarshalAs(UnmanagedType.U1)] bool p2);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static std.StreamBufferHandle* edn(std.IosStream* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static std.LocaleHandle* edo(std.LocaleHandle* p0, void* p1);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static std.LocaleHandle* edp(std.LocaleHandle* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static nint edq(std.StreamBufferHandle* p0, sbyte p1);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.I1)]
     internal extern static sbyte edr(std.IosStream* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static std.LocaleHandle* eds(std.IosStream* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void edt(std.LocaleHandle* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.I8)]
     internal extern static long edu(std.StreamBufferHandle* p0, sbyte* p1, [MarshalAs(UnmanagedType.I8)] long p2);
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static std.LocaleHandle* edo(std.LocaleHandle* p0, nint p1);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.U1)]
     internal extern static bool edv();
 
-    [DllImport("", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.ThisCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static std.LocaleHandle* edo(std.LocaleHandle* p0, [MarshalAs(UnmanagedType.R8)] double p1);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static std.ParseState* edw(std.ParseState* p0, [MarshalAs(UnmanagedType.I8)] long p1);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static int rand();
@@ -359,7 +359,7 @@ internal unsafe partial class Module1
     [SuppressUnmanagedCodeSecurity]
     internal extern static void* _getFiberPtrId();
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void _amsg_exit(int p0);
@@ -371,22 +371,22 @@ internal unsafe partial class Module1
     /// <summary>
     /// The argument is a delay in milliseconds.
     /// </summary>
-    [DllImport("", CallingConvention = CallingConvention.StdCall, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.StdCall, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void Sleep([MarshalAs(UnmanagedType.U4)] uint p0);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void _cexit();
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static int __FrameUnwindFilter(_EXCEPTION_POINTERS* p0);
 
-    [DllImport("", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
+    [DllImport("managedcsg_native", CallingConvention = CallingConvention.Cdecl, SetLastError = true, ExactSpelling = false)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     [SuppressUnmanagedCodeSecurity]
     internal extern static void terminate();

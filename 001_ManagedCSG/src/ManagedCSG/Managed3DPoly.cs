@@ -17,7 +17,7 @@ namespace ManagedCSG
         ALL
     };
 
-    public class CSGPolyhedronData
+    public partial class CSGPolyhedronData
     {
         internal unsafe carve.input.PolyhedronData* _polyData;
 
