@@ -275,7 +275,7 @@ namespace NorriRio
                 // GetDirectoryName on a path ending in a separator returns the folder itself.
                 // "C:\Tmp\P1\" gives "C:\Tmp\P1".
                 _ectSession = new ECTBuildingpartsSession(_ecoCataloguesPath,
-                    Path.GetDirectoryName(_ecoBuildingspartPath), _ecoTeturesPath);
+                    _ecoBuildingspartPath.TrimEnd('\\', '/'), _ecoTeturesPath);
                 //Catalog initial reload
                 BTCatalogueCntrl.Init(_ectSession, true);
             }

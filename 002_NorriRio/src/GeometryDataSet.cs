@@ -117,6 +117,9 @@ namespace GeometryDB
 
             protected T Get<T>(string column)
             {
+                // A null text reads as "" (the typed DataSet's "_empty" null value).
+                if (typeof(T) == typeof(string) && IsNull(column))
+                    return (T)(object)"";
                 try
                 {
                     return (T)this[column];

@@ -1,28 +1,41 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
+using System.Linq;
 using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
 using System.Windows.Forms;
 using System.Windows.Media.Media3D;
 using GeometryDB;
+using TORRODOR.ECTBuildingpartsGUI;
+using TORRODOR.ECTCatalogueCntrl;
 
 namespace NorriRio
 {
     /// <summary>
-    /// NorriRio's main window: holds the open project and serves the connector while it is shown.
+    /// NorriRio's main window: holds the open project, shows its building-parts catalogue and 3D
+    /// view, offers the energy jobs, and serves the connector while it is shown.
     /// </summary>
     public class MainForm : Form
     {
         private Connector _connector;
         private readonly GLGeoControl _viewer = new GLGeoControl { Dock = DockStyle.Fill };
+        private BTCatalogueLeaf _selectedPart;
+        private readonly SplitContainer _split = new SplitContainer { Dock = DockStyle.Fill, FixedPanel = FixedPanel.Panel1 };
 
         public GeometryDataSet GeoData { get; private set; }
         public string ProjectFile { get; private set; }
         public GLGeoControl Viewer { get { return _viewer; } }
+        public Ecotech Ecotech { get; private set; }
 
-        public MainForm()
+        private readonly Globals _globals;
+
+        public MainForm(Globals globals)
         {
+            _globals = globals;
+            Ecotech = new Ecotech(globals, null);
+            Ecotech.ecoBAEvent += (sender, e) => { if (e.Event == EcoDBEvent.DoRefreshEcoDB) RefreshProject(); };
             ClientSize = new Size(1024, 700);
             MainMenuStrip = new MenuStrip();
             ToolStripMenuItem file = new ToolStripMenuItem("&File");
@@ -31,8 +44,82 @@ namespace NorriRio
             file.DropDownItems.Add("E&xit", null, delegate { Close(); });
             MainMenuStrip.Items.Add(file);
             MainMenuStrip.Items.Add(ViewMenu());
-            Controls.Add(_viewer);
+            MainMenuStrip.Items.Add(EnergyMenu());
+            SplitContainer split = _split;
+            if (Ecotech.BTCatalogueCntrl != null)
+            {
+                Ecotech.BTCatalogueCntrl.Dock = DockStyle.Fill;
+                Ecotech.BTCatalogueCntrl.BTSelected += leaf => _selectedPart = leaf;
+                Ecotech.BtCatalogueInfoCntrl.Dock = DockStyle.Bottom;
+                Ecotech.BtCatalogueInfoCntrl.Height = 110;
+                split.Panel1.Controls.Add(Ecotech.BTCatalogueCntrl);
+                split.Panel1.Controls.Add(Ecotech.BtCatalogueInfoCntrl);
+            }
+            split.Panel2.Controls.Add(_viewer);
+            Controls.Add(split);
             Controls.Add(MainMenuStrip);
+        }
+
+        private ToolStripMenuItem EnergyMenu()
+        {
+            ToolStripMenuItem energy = new ToolStripMenuItem("&Energy");
+            ToolStripMenuItem newPart = new ToolStripMenuItem("&New building part");
+            foreach (BuildingpartType type in Enum.GetValues(typeof(BuildingpartType)))
+                newPart.DropDownItems.Add(type.ToString(), null, delegate { Ecotech.NewECOBuildingPart(type, Handle); });
+            energy.DropDownItems.Add(newPart);
+            energy.DropDownItems.Add("&Assign selected part...", null, delegate { AssignSelectedPart(); });
+            energy.DropDownItems.Add("&Default U-values", null, delegate { Ecotech.AssignDefaultUValues(GeoData); RefreshProject(); });
+            energy.DropDownItems.Add("&Project settings...", null, delegate
+            {
+                using (OIBSettings settings = new OIBSettings(Ecotech))
+                    settings.ShowDialog(this);
+            });
+            energy.DropDownItems.Add("&Shading of openings...", null, delegate
+            {
+                List<DataRow> openings = RowChooser.Choose(this, "Openings", VisibleRows(GeoData.Openings), true);
+                Ecotech.ShowShadowDialog(openings.Cast<GeometryDataSet.OpeningsRow>().ToList());
+            });
+            energy.DropDownItems.Add("&Export Ecotech project...", null, delegate
+            {
+                using (SaveFileDialog dlg = new SaveFileDialog { Filter = "Ecotech project|*.xml", DefaultExt = "xml" })
+                {
+                    if (dlg.ShowDialog(this) == DialogResult.OK && !Ecotech.WriteEcotechProjectXML(dlg.FileName))
+                        MessageBox.Show(this, "The project could not be exported.", Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                }
+            });
+            return energy;
+        }
+
+        /// <summary>
+        /// The project's areas or openings that are not deleted.
+        /// </summary>
+        private static List<DataRow> VisibleRows(DataTable table)
+        {
+            return table.Rows.Cast<DataRow>().Where(r => r.GetParentRow(r.Table.ParentRelations["GeoProperties_" + r.Table.TableName]) is GeometryDataSet.GeoPropertiesRow g && !g.Deleted).ToList();
+        }
+
+        /// <summary>
+        /// Gives the part chosen in the catalogue to an area or opening.
+        /// </summary>
+        private void AssignSelectedPart()
+        {
+            if (_selectedPart == null)
+                return;
+            string xml = File.ReadAllText(_selectedPart.PrimKeyCondition.ToString());
+            DataRow row = RowChooser.Choose(this, "Assign " + _selectedPart, VisibleRows(GeoData.Areas).Concat(VisibleRows(GeoData.Openings)).ToList(), false).FirstOrDefault();
+            if (row == null)
+                return;
+            Ecotech.AddEnergyParam(row, xml);
+            RefreshProject();
+        }
+
+        /// <summary>
+        /// Shows the project anew after its parts or U-values changed.
+        /// </summary>
+        private void RefreshProject()
+        {
+            _viewer.GeoData = GeoData;
+            Ecotech.RefreshCatalogue();
         }
 
         private ToolStripMenuItem ViewMenu()
@@ -91,6 +178,7 @@ namespace NorriRio
             GeometryDataSet geo = new GeometryDataSet();
             geo.Projects.Rows.Add(geo.Projects.NewRow());
             geo.Projects[0].ProjectName = "New project";
+            geo.Projects[0].Country = _globals.AppSettings.App_Country;
             SetProject(geo, null);
         }
 
@@ -122,6 +210,7 @@ namespace NorriRio
         {
             GeoData = geo;
             ProjectFile = fileName;
+            Ecotech.GeoData = geo;
             _viewer.GeoData = geo;
             _viewer.ZoomExtents();
             Text = "NorriRio - " + (geo.Projects.Count > 0 && !geo.Projects[0].IsProjectNameNull() ? geo.Projects[0].ProjectName : Path.GetFileNameWithoutExtension(fileName));
@@ -148,6 +237,7 @@ namespace NorriRio
         protected override void OnLoad(EventArgs e)
         {
             base.OnLoad(e);
+            _split.SplitterDistance = 280;
             _connector = new Connector(args => (bool)Invoke(new Func<string[], bool>(OpenCommandLine), new object[] { args }));
         }
 

@@ -9,7 +9,6 @@ using System.Xml.XPath;
 using ComponentFactory.Krypton.Toolkit;
 using NorriRio.Properties;
 using ECOKRNL_NET;
-using Globals;
 using XPathPlus;
 
 namespace NorriRio
@@ -19,12 +18,12 @@ namespace NorriRio
         // Class to set the default OIB settings
 
         #region Declarations
-        private Quavolio _ect;
-        private Globals.Globals _globals;
+        private Ecotech _ect;
+        private Globals _globals;
         #endregion
 
         #region OIB Settings Dialog
-        public OIBSettings(Quavolio ect)
+        public OIBSettings(Ecotech ect)
         {
             _ect = ect;
             _globals = ect._globals;

@@ -13,7 +13,7 @@ namespace NorriRio
         static void Main(string[] args)
         {
             Application.EnableVisualStyles();
-            MainForm form = new MainForm();
+            MainForm form = new MainForm(new Globals());
             if (!form.OpenCommandLine(args))
                 form.NewProject();
             Application.Run(form);

@@ -7,7 +7,7 @@ namespace NorriRio
         private TORRODOR.ECTEPBD2011GUI.ECTEPBD2011BerechnungGUI _eawGUI;
         private Globals _globals;
         internal System.Windows.Forms.Integration.ElementHost ehEAW;
-        private Quavolio _elmeTia;
+        private Ecotech _elmeTia;
 
         #endregion
         private System.ComponentModel.IContainer components;
@@ -17,7 +17,7 @@ namespace NorriRio
 
 
         #region GUIUpdateMethods
-        public eawGUIDlg(Quavolio elmetia)
+        public eawGUIDlg(Ecotech elmetia)
         {
             this.InitializeComponent();
 

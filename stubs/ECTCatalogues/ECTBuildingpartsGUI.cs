@@ -17,9 +17,17 @@ namespace TORRODOR.ECTBuildingpartsGUI
     {
         public ECTBuildingpartsSession(string cataloguesPath, string projectPath, string texturesPath)
         {
-            CataloguesPath = cataloguesPath;
-            ProjectPath = projectPath;
-            TexturesPath = texturesPath;
+            CataloguesPath = Native(cataloguesPath);
+            ProjectPath = Native(projectPath);
+            TexturesPath = Native(texturesPath);
+        }
+
+        /// <summary>
+        /// The program joins paths with backslashes; off Windows they become separators.
+        /// </summary>
+        internal static string Native(string path)
+        {
+            return path == null ? null : path.Replace('\\', Path.DirectorySeparatorChar);
         }
 
         public string CataloguesPath { get; private set; }

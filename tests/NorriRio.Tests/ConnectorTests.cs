@@ -23,7 +23,7 @@ namespace NorriRio.Tests
         [Fact]
         public void EcoConnectOpensAProjectInTheRunningWindowAndRefusesAMissingFile()
         {
-            MainForm saved = new MainForm();
+            MainForm saved = TestGlobals.NewWindow();
             saved.NewProject();
             saved.GeoData.Projects[0].ProjectName = "Piped";
             string file = Path.GetTempFileName();
@@ -33,7 +33,7 @@ namespace NorriRio.Tests
             ManualResetEvent shown = new ManualResetEvent(false);
             Thread ui = new Thread(() =>
             {
-                form = new MainForm();
+                form = TestGlobals.NewWindow();
                 form.NewProject();
                 form.Shown += delegate { shown.Set(); };
                 Application.Run(form);

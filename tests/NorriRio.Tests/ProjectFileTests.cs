@@ -9,7 +9,7 @@ namespace NorriRio.Tests
         [Fact]
         public void SavedProjectOpensWithItsRowsAndParentRows()
         {
-            MainForm form = new MainForm();
+            MainForm form = TestGlobals.NewWindow();
             form.NewProject();
             GeometryDataSet geo = form.GeoData;
             geo.Projects[0].ProjectName = "Haus Berger";
@@ -26,7 +26,7 @@ namespace NorriRio.Tests
             string file = Path.GetTempFileName();
             form.SaveProject(file);
 
-            MainForm other = new MainForm();
+            MainForm other = TestGlobals.NewWindow();
             Assert.True(other.OpenProject(file));
             GeometryDataSet read = other.GeoData;
             Assert.Equal("NorriRio - Haus Berger", other.Text);
@@ -43,7 +43,7 @@ namespace NorriRio.Tests
         [Fact]
         public void MissingOrUnreadableFileLeavesTheOpenProject()
         {
-            MainForm form = new MainForm();
+            MainForm form = TestGlobals.NewWindow();
             form.NewProject();
             GeometryDataSet before = form.GeoData;
             string bad = Path.GetTempFileName();

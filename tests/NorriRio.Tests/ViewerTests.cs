@@ -33,7 +33,7 @@ namespace NorriRio.Tests
         /// </summary>
         private static MainForm OpenedProject()
         {
-            MainForm form = new MainForm();
+            MainForm form = TestGlobals.NewWindow();
             form.NewProject();
             DataRowFactory rows = new DataRowFactory(form.GeoData);
             GeometryDataSet.AreasRow wall = Area(rows, "0,0,0 100,0,0 100,0,50;0,0,0 100,0,50 0,0,50", "0,0,0 100,0,0 100,0,50 0,0,50");
@@ -45,7 +45,7 @@ namespace NorriRio.Tests
             Shape(rows.Opening(wall).GeoPropertiesRow, "-900,0,10 40,0,10 40,0,30", null, true, true);
             string file = Path.GetTempFileName();
             form.SaveProject(file);
-            MainForm opened = new MainForm();
+            MainForm opened = TestGlobals.NewWindow();
             Assert.True(opened.OpenProject(file));
             File.Delete(file);
             return opened;
