@@ -273,6 +273,7 @@ namespace GeometryDB
                 "UValue", typeof(string), "EnergyParam1", typeof(string), "EnergyParam2", typeof(string))
             {
                 Columns["NeighborRoomID"].DefaultValue = -1;
+                Columns["Inclination"].DefaultValue = 0.0;
             }
 
             public DataColumn UValueColumn { get { return Columns["UValue"]; } }
@@ -303,7 +304,9 @@ namespace GeometryDB
                 "GeoPropertyID", typeof(int), "AreaID", typeof(int), "AreaTypeID", typeof(int), "Orientation", typeof(double),
                 "UValue", typeof(string), "GValue", typeof(string), "GlassFactor", typeof(string),
                 "EnergyParam1", typeof(string), "EnergyParam2", typeof(string), "ShadowSettings", typeof(string))
-            { }
+            {
+                Columns["Orientation"].DefaultValue = 0.0;
+            }
 
             public DataColumn UValueColumn { get { return Columns["UValue"]; } }
             public DataColumn GValueColumn { get { return Columns["GValue"]; } }

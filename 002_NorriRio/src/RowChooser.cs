@@ -11,7 +11,7 @@ namespace NorriRio
     /// </summary>
     public class RowChooser : Form
     {
-        private readonly ListBox _rows = new ListBox { Name = "rows", Dock = DockStyle.Fill };
+        private readonly ListBox _rows = new ListBox { Name = "rows", Dock = DockStyle.Fill, FormattingEnabled = true };
 
         private RowChooser(string title, IList<DataRow> rows, bool multiple)
         {

@@ -30,10 +30,11 @@ namespace TORRODOR.ECTEPBD2011HWKB
     {
         internal static string Serialize(object value)
         {
-            using (StringWriter writer = new StringWriter())
+            using (MemoryStream stream = new MemoryStream())
             {
-                new XmlSerializer(value.GetType()).Serialize(writer, value);
-                return writer.ToString();
+                new XmlSerializer(value.GetType()).Serialize(stream, value);
+                stream.Seek(0, SeekOrigin.Begin);
+                return new StreamReader(stream).ReadToEnd();
             }
         }
 

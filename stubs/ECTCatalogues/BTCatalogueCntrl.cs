@@ -27,7 +27,21 @@ namespace TORRODOR.ECTBuildingpartsGUI
     /// </summary>
     public class BTCatalogueLeaf
     {
-        internal BTCatalogueLeaf(string file) { PrimKeyCondition = file; }
+        private readonly string _name;
+
+        internal BTCatalogueLeaf(string file)
+        {
+            PrimKeyCondition = file;
+            try
+            {
+                BelriVanDocument document = new BelriVanFactory().LoadBelriVanFromFile(file);
+                _name = document.ECTConstructions != null ? document.ECTConstructions[0].Name : document.ECTWindowDoors[0].Name;
+            }
+            catch (Exception)
+            {
+                _name = Path.GetFileNameWithoutExtension(file);
+            }
+        }
 
         public object PrimKeyCondition { get; private set; }
 
@@ -44,7 +58,10 @@ namespace TORRODOR.ECTBuildingpartsGUI
             return string.Format(CultureInfo.InvariantCulture, "{0}\r\n{1}\r\nU = {2:0.00} W/m²K\r\n{3}\r\n{4:s}", windowDoor.Name, windowDoor.WindowDoorType, windowDoor.Addons.Physics.u, windowDoor.UniqueID, windowDoor.DateChanged);
         }
 
-        public override string ToString() { return Path.GetFileNameWithoutExtension(PrimKeyCondition.ToString()); }
+        /// <summary>
+        /// The part's name, as the catalogue lists it.
+        /// </summary>
+        public override string ToString() { return _name; }
     }
 
     public class BtCatalogueInfoCntrl : UserControl

@@ -38,6 +38,21 @@ namespace ComponentFactory.Krypton.Toolkit
         public KryptonButton() { Values = new KryptonValues(this); }
 
         public KryptonValues Values { get; private set; }
+
+        /// <summary>
+        /// The Click handlers run before the button's DialogResult closes the form, as on
+        /// Windows (Mono's WinForms closes it first).
+        /// </summary>
+        protected override void OnClick(System.EventArgs e)
+        {
+            DialogResult result = DialogResult;
+            DialogResult = DialogResult.None;
+            base.OnClick(e);
+            DialogResult = result;
+            Form form = FindForm();
+            if (form != null && result != DialogResult.None)
+                form.DialogResult = result;
+        }
     }
 
     public class KryptonLabel : Label
