@@ -5,8 +5,9 @@ namespace NorriRio
     public partial class Ecotech
     {
         /// <summary>
-        /// Builds the certificate panel once and hands it the project's equipment, calculation
-        /// and project data; with recalculate the project is exported again first.
+        /// Builds the certificate panel once and hands it the project (its BelriVan export) and
+        /// the project's equipment, calculation and project data as they stand in the project
+        /// row; with recalculate the project is exported again first.
         /// </summary>
         internal void InitEAWGUI(bool showUI, bool recalculate)
         {
@@ -14,7 +15,7 @@ namespace NorriRio
                 return;
             if (recalculate || lBelriVan == null)
                 InitEAWCalculation();
-            if (lECTEPBD2011HWKB == null && !InitHWKB())
+            if (!InitHWKB())
                 return;
             if (eawGUI == null)
                 eawGUI = new ECTEPBD2011BerechnungGUI();
@@ -22,6 +23,7 @@ namespace NorriRio
             eawGUI.AnlageXMLStr = _geoData.Projects[0].energyEquipment;
             eawGUI.CalcDataStr = lECTEPBD2011HWKB.CalcData.Serialize();
             eawGUI.ProjectDataStr = lECTEPBD2011HWKB.ProjectData.Serialize();
+            eawGUI.lBelriVan = lBelriVan;
             if (showUI)
                 eawGUI.OwnerFormActivated();
         }

@@ -87,7 +87,41 @@ namespace NorriRio
                         MessageBox.Show(this, "The project could not be exported.", Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
             });
+            energy.DropDownItems.Add(new ToolStripSeparator());
+            // The certificate jobs check the project data before they refresh the certificate
+            // settings from the project row, so the window refreshes them first.
+            energy.DropDownItems.Add("Energy &certificate...", null, delegate { Ecotech.InitEAWGUI(false, true); Ecotech.ShowEAWDialog(true); });
+            energy.DropDownItems.Add("Certificate &result...", null, delegate { ShowEAWResult(); });
+            energy.DropDownItems.Add("&Print certificate...", null, delegate
+            {
+                using (SaveFileDialog dlg = new SaveFileDialog { Filter = "Text|*.txt", DefaultExt = "txt" })
+                {
+                    Ecotech.InitEAWGUI(false, true);
+                    if (dlg.ShowDialog(this) == DialogResult.OK && !Ecotech.PrintEAW(dlg.FileName, true))
+                        MessageBox.Show(this, "The certificate could not be printed.", Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                }
+            });
+            energy.DropDownItems.Add("Certificate project &data...", null, delegate { Ecotech.OIBSettings(GeoData); });
+            energy.DropDownItems.Add("Check &Ecotech installation", null, delegate
+            {
+                Ecotech.CheckEcotechVersion();
+                MessageBox.Show(this, Ecotech.IsEcotechInstalled() ? "Ecotech is installed." : "Ecotech is not installed.", Text);
+            });
             return energy;
+        }
+
+        /// <summary>
+        /// Calculates the certificate and shows its label.
+        /// </summary>
+        private void ShowEAWResult()
+        {
+            Ecotech.InitEAWGUI(false, true);
+            Bitmap picture = Ecotech.GetEAWResultPicture(400, 250, true, false, false);
+            using (Form result = new Form { Text = "Energy certificate", ClientSize = new Size(400, 250), StartPosition = FormStartPosition.CenterParent })
+            {
+                result.Controls.Add(new PictureBox { Image = picture, Dock = DockStyle.Fill, SizeMode = PictureBoxSizeMode.CenterImage });
+                result.ShowDialog(this);
+            }
         }
 
         /// <summary>

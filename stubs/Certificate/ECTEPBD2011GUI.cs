@@ -2,6 +2,8 @@
 // had (it is WPF): the project data and shading dialogs are the plain value dialog, editing the
 // values they are given; the calculation panel holds the settings documents.
 using System.Globalization;
+using System.Linq;
+using TORRODOR.ECTEPBD2011;
 using ECOKRNL_NET_GUI;
 using TORRODOR.BelriVan;
 using TORRODOR.ECTEPBD2011HWKB;
@@ -17,12 +19,46 @@ namespace TORRODOR.ECTEPBD2011GUI
         public string AnlageXMLStr { get; set; }
         public string CalcDataStr { get; set; }
         public string ProjectDataStr { get; set; }
+        /// <summary>
+        /// The BelriVan document of the project the panel calculates.
+        /// </summary>
+        public TORRODOR.BelriVan.BelriVan lBelriVan { get; set; }
 
         public void OwnerFormActivated() { }
 
         public void ResizeControl(int width, int height) { }
 
-        public bool PrintForNorririo(ref string fileName) { return false; }
+        /// <summary>
+        /// Calculates the certificate and writes its project data and figures to the file as
+        /// text; false when it can't be calculated or written.
+        /// </summary>
+        public bool PrintForNorririo(ref string fileName)
+        {
+            ECTEPBD2011Calc calc = new ECTEPBD2011Calc(true)
+            {
+                lBelriVan = lBelriVan,
+                lCalcData = TORRODOR.ECTEPBD2011HWKB.HWKBXml.Deserialize<ECTEPBD2011HWKBCalcData>(CalcDataStr),
+                lProjectData = TORRODOR.ECTEPBD2011HWKB.HWKBXml.Deserialize<ECTEPBD2011HWKBProjectData>(ProjectDataStr),
+                AnlageXMLStr = AnlageXMLStr
+            };
+            ECOKRNL_NET_BASE.ECTMessagesF messages = null;
+            bool nothingToDo = false;
+            if (lBelriVan == null || !calc.Calculate_OK(true, false, ref messages, ref nothingToDo))
+                return false;
+            ECTEPBD2011HWKBProjectData data = calc.lProjectData;
+            string[] lines = new[] { "Energy certificate", data.Name, (data.Strasse + " " + data.Hausnummer).Trim(), (data.Plz + " " + data.Ort).Trim(), "" }.Concat(calc.Figures()).ToArray();
+            try
+            {
+                System.IO.File.WriteAllLines(fileName, lines);
+                return true;
+            }
+            catch (System.Exception)
+            {
+                return false;
+            }
+        }
+
+        public override string ToString() { return "Energy certificate calculation"; }
     }
 
     public class ECTEPBD2011ProjectGUI

@@ -26,9 +26,9 @@ namespace TORRODOR.ECTEPBD2011HWKB
     /// <summary>
     /// Serializes an object of the settings document as its own XML document.
     /// </summary>
-    internal static class Xml
+    public static class HWKBXml
     {
-        internal static string Serialize(object value)
+        public static string Serialize(object value)
         {
             using (MemoryStream stream = new MemoryStream())
             {
@@ -38,7 +38,7 @@ namespace TORRODOR.ECTEPBD2011HWKB
             }
         }
 
-        internal static T Deserialize<T>(string xml)
+        public static T Deserialize<T>(string xml)
         {
             using (XmlReader reader = XmlReader.Create(new StringReader(xml), new XmlReaderSettings { XmlResolver = null }))
                 return (T)new XmlSerializer(typeof(T)).Deserialize(reader);
@@ -53,9 +53,9 @@ namespace TORRODOR.ECTEPBD2011HWKB
         [XmlAnyElement]
         public XmlElement[] Settings { get; set; }
 
-        public string Serialize() { return Xml.Serialize(this); }
+        public string Serialize() { return HWKBXml.Serialize(this); }
 
-        public ECTEPBD2011HWKBCalcData Clone() { return Xml.Deserialize<ECTEPBD2011HWKBCalcData>(Serialize()); }
+        public ECTEPBD2011HWKBCalcData Clone() { return HWKBXml.Deserialize<ECTEPBD2011HWKBCalcData>(Serialize()); }
     }
 
     /// <summary>
@@ -73,15 +73,14 @@ namespace TORRODOR.ECTEPBD2011HWKB
         public XmlElement[] Other { get; set; }
 
         /// <summary>
-        /// The certificate needs a name, an address and the building year.
+        /// The certificate needs a name and an address.
         /// </summary>
         public bool IsInputOk()
         {
-            return !string.IsNullOrWhiteSpace(Name) && !string.IsNullOrWhiteSpace(Plz) && !string.IsNullOrWhiteSpace(Ort)
-                && !string.IsNullOrWhiteSpace(Strasse) && !string.IsNullOrWhiteSpace(OIBDefaultUValues.Baujahr);
+            return !string.IsNullOrWhiteSpace(Name) && !string.IsNullOrWhiteSpace(Strasse) && !string.IsNullOrWhiteSpace(Plz) && !string.IsNullOrWhiteSpace(Ort);
         }
 
-        public string Serialize() { return Xml.Serialize(this); }
+        public string Serialize() { return HWKBXml.Serialize(this); }
     }
 
     /// <summary>

@@ -45,11 +45,11 @@ namespace ComponentFactory.Krypton.Toolkit
         /// </summary>
         protected override void OnClick(System.EventArgs e)
         {
+            Form form = FindForm();
             DialogResult result = DialogResult;
             DialogResult = DialogResult.None;
             base.OnClick(e);
             DialogResult = result;
-            Form form = FindForm();
             if (form != null && result != DialogResult.None)
                 form.DialogResult = result;
         }
