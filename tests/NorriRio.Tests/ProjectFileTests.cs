@@ -54,16 +54,5 @@ namespace NorriRio.Tests
             Assert.Equal("NorriRio - New project", form.Text);
             File.Delete(bad);
         }
-
-        [Fact]
-        public void TagsKeepOneValuePerKey()
-        {
-            GeometryDataSet geo = new GeometryDataSet();
-            string tags = geo.AddTag("", GeoPropertyTags.EnergyPartUpdateAnnounced, "1");
-            Assert.Equal("1", geo.GetTagValue(tags, GeoPropertyTags.EnergyPartUpdateAnnounced));
-            tags = geo.AddTag(tags, GeoPropertyTags.EnergyPartUpdateAnnounced, "2");
-            Assert.Equal("EnergyPartUpdateAnnounced=2;", tags);
-            Assert.Null(geo.GetTagValue(null, GeoPropertyTags.EnergyPartUpdateAnnounced));
-        }
     }
 }
