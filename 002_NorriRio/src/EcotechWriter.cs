@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Collections.Generic;
 using System.Data;
 using System.Globalization;
 using System.IO;
@@ -31,8 +32,12 @@ namespace EcotechWriter
         public void WriteProject(GeometryDataSet geo)
         {
             BelriVan document = new BelriVan();
+            Dictionary<GeometryDataSet.BuildingPartsRow, BelriVan> parts = new Dictionary<GeometryDataSet.BuildingPartsRow, BelriVan>();
             foreach (GeometryDataSet.BuildingPartsRow part in geo.BuildingParts)
-                document.AddBelriVan(BelriVan.Deserialize(part.XML));
+            {
+                parts[part] = BelriVan.Deserialize(part.XML);
+                document.AddBelriVan(parts[part]);
+            }
 
             ECTGeometry geometry = new ECTGeometry { Name = geo.Projects.Count > 0 ? geo.Projects[0].ProjectName : "", UniqueID = "G1" };
             geometry.ECTGeometryUnits = new[]
@@ -49,7 +54,7 @@ namespace EcotechWriter
                 {
                     Name = area.EnergyParam1,
                     UniqueID = "A" + id,
-                    ECTConstructionUniqueID = ConstructionOf(document, area, id),
+                    ECTConstructionUniqueID = ConstructionOf(document, parts, area, id),
                     ECTGeometryUnit1UniqueID = "U1",
                     ECTGeometryUnit2UniqueID = "U2",
                     Pitch = (float)(area.IsNull("Inclination") ? 0 : area.Inclination)
@@ -60,7 +65,7 @@ namespace EcotechWriter
                     if (opening.GeoPropertiesRow == null || opening.GeoPropertiesRow.Deleted)
                         continue;
                     string openingId = opening["OpeningID"].ToString();
-                    geometryArea.AddWindowDoor(new ECTGeometryAreaWindowDoor { UniqueID = "O" + openingId, ECTWindowDoorUniqueID = WindowDoorOf(document, geo, opening, openingId), Count = 1 });
+                    geometryArea.AddWindowDoor(new ECTGeometryAreaWindowDoor { UniqueID = "O" + openingId, ECTWindowDoorUniqueID = WindowDoorOf(document, parts, geo, opening, openingId), Count = 1 });
                 }
                 geometry.ECTGeometryAreas = Append(geometry.ECTGeometryAreas, geometryArea);
             }
@@ -83,10 +88,10 @@ namespace EcotechWriter
         /// <summary>
         /// The construction of the area's part, or a new one of the area's type and U-value.
         /// </summary>
-        private string ConstructionOf(BelriVan document, GeometryDataSet.AreasRow area, string id)
+        private string ConstructionOf(BelriVan document, Dictionary<GeometryDataSet.BuildingPartsRow, BelriVan> parts, GeometryDataSet.AreasRow area, string id)
         {
             GeometryDataSet.BuildingPartsRow part = area.GeoPropertiesRow.BuildingPartsRow;
-            ECTConstruction linked = part == null ? null : (BelriVan.Deserialize(part.XML).ECTConstructions ?? new ECTConstruction[0]).FirstOrDefault();
+            ECTConstruction linked = part == null ? null : (parts[part].ECTConstructions ?? new ECTConstruction[0]).FirstOrDefault();
             if (linked != null)
                 return linked.UniqueID;
             ENUMConstructionType type;
@@ -107,10 +112,10 @@ namespace EcotechWriter
         /// <summary>
         /// The window/door of the opening's part, or a new one of the opening's size and U-value.
         /// </summary>
-        private string WindowDoorOf(BelriVan document, GeometryDataSet geo, GeometryDataSet.OpeningsRow opening, string id)
+        private string WindowDoorOf(BelriVan document, Dictionary<GeometryDataSet.BuildingPartsRow, BelriVan> parts, GeometryDataSet geo, GeometryDataSet.OpeningsRow opening, string id)
         {
             GeometryDataSet.BuildingPartsRow part = opening.GeoPropertiesRow.BuildingPartsRow;
-            ECTWindowDoor linked = part == null ? null : (BelriVan.Deserialize(part.XML).ECTWindowDoors ?? new ECTWindowDoor[0]).FirstOrDefault();
+            ECTWindowDoor linked = part == null ? null : (parts[part].ECTWindowDoors ?? new ECTWindowDoor[0]).FirstOrDefault();
             if (linked != null)
                 return linked.UniqueID;
             ECTWindowDoor windowDoor = new ECTWindowDoor { Name = "Opening " + id, UniqueID = "OPENING-" + id, WindowDoorType = opening.AreaTypeID == 6 ? ENUMWindowDoorType.EXTERNALDOOR : ENUMWindowDoorType.EXTERNALWINDOW };

@@ -45,18 +45,17 @@ namespace NorriRio
             MainMenuStrip.Items.Add(file);
             MainMenuStrip.Items.Add(ViewMenu());
             MainMenuStrip.Items.Add(EnergyMenu());
-            SplitContainer split = _split;
             if (Ecotech.BTCatalogueCntrl != null)
             {
                 Ecotech.BTCatalogueCntrl.Dock = DockStyle.Fill;
                 Ecotech.BTCatalogueCntrl.BTSelected += leaf => _selectedPart = leaf;
                 Ecotech.BtCatalogueInfoCntrl.Dock = DockStyle.Bottom;
                 Ecotech.BtCatalogueInfoCntrl.Height = 110;
-                split.Panel1.Controls.Add(Ecotech.BTCatalogueCntrl);
-                split.Panel1.Controls.Add(Ecotech.BtCatalogueInfoCntrl);
+                _split.Panel1.Controls.Add(Ecotech.BTCatalogueCntrl);
+                _split.Panel1.Controls.Add(Ecotech.BtCatalogueInfoCntrl);
             }
-            split.Panel2.Controls.Add(_viewer);
-            Controls.Add(split);
+            _split.Panel2.Controls.Add(_viewer);
+            Controls.Add(_split);
             Controls.Add(MainMenuStrip);
         }
 
