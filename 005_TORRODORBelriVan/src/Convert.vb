@@ -135,9 +135,10 @@ Friend Module Convert
                 Case Else
                     Return False
             End Select
-            ' The version is read back from the document after every step. Each step must
-            ' therefore end by storing a higher version, or the same step is selected again on the
-            ' next pass.
+            ' The version is read back from the document after every step. A step that stores no
+            ' higher version, as the first one in a document without a /BelriVan root, has no way
+            ' on and ends with False.
+            If GetSchemaVersion(XMLDOM) <= Version Then Return False
             Version = GetSchemaVersion(XMLDOM)
         End While
 
@@ -191,20 +192,20 @@ Friend Module Convert
 
                     AddElementToXMLNode(XMLThicknessElem, "Type", "VALUES")
 
-                    ' Old thickness values are copied into PossibleValues, one "Values" child per
-                    ' float, before the old Values node is deleted below. Reversing these two
-                    ' steps would lose the thickness list.
-                    XMLTempElem2 = AddElementToXMLNode(XMLThicknessElem, "PossibleValues")
+                    ' Old thickness values are copied into PossibleValues/Values, one "float" child
+                    ' per value, the form the list is read in, before the old Values node is
+                    ' deleted below. Reversing these two steps would lose the thickness list.
+                    XMLTempElem2 = AddElementToXMLNode(AddElementToXMLNode(XMLThicknessElem, "PossibleValues"), "Values")
                     ' For Each took the material item list once, when the outer loop started.
                     ' Reusing XMLNodeList here does not change which items that loop visits.
                     XMLNodeList = XMLThicknessElem.SelectNodes("Values/PossibleThickness/float")
                     If Not XMLNodeList Is Nothing Then
                         For Each XMLTempElem In XMLNodeList
-                            AddElementToXMLNode(XMLTempElem2, "Values", XMLTempElem.InnerText)
+                            AddElementToXMLNode(XMLTempElem2, "float", XMLTempElem.InnerText)
                         Next
                     End If
                     ' Only the old direct child "Values" of Thickness is matched. The new "Values"
-                    ' entries sit inside PossibleValues and stay.
+                    ' sits inside PossibleValues and stays.
                     If Not XMLThicknessElem.SelectSingleNode("Values") Is Nothing Then _
                         DelElementFromXMLNode(XMLThicknessElem, "Values")
 

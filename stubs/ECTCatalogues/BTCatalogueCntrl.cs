@@ -23,7 +23,8 @@ namespace TORRODOR.ECTBuildingpartsGUI
     using BelriVanDocument = TORRODOR.BelriVan.BelriVan;
 
     /// <summary>
-    /// A part file of the catalogue; PrimKeyCondition is its path.
+    /// A part file of the catalogue; PrimKeyCondition is its path. A file that holds no part
+    /// throws.
     /// </summary>
     public class BTCatalogueLeaf
     {
@@ -32,15 +33,8 @@ namespace TORRODOR.ECTBuildingpartsGUI
         internal BTCatalogueLeaf(string file)
         {
             PrimKeyCondition = file;
-            try
-            {
-                BelriVanDocument document = new BelriVanFactory().LoadBelriVanFromFile(file);
-                _name = document.ECTConstructions != null ? document.ECTConstructions[0].Name : document.ECTWindowDoors[0].Name;
-            }
-            catch (Exception)
-            {
-                _name = Path.GetFileNameWithoutExtension(file);
-            }
+            BelriVanDocument document = new BelriVanFactory().LoadBelriVanFromFile(file);
+            _name = document.ECTConstructions != null ? document.ECTConstructions[0].Name : document.ECTWindowDoors[0].Name;
         }
 
         public object PrimKeyCondition { get; private set; }
@@ -79,7 +73,8 @@ namespace TORRODOR.ECTBuildingpartsGUI
     }
 
     /// <summary>
-    /// The parts of the session's project folder, then those of its catalogue folder.
+    /// The parts of the session's project folder, then those of its catalogue folder; files that
+    /// hold no part are left out.
     /// </summary>
     public class BTCatalogueCntrl : UserControl
     {
@@ -128,7 +123,15 @@ namespace TORRODOR.ECTBuildingpartsGUI
                 if (!string.IsNullOrEmpty(folder) && Directory.Exists(folder))
                 {
                     foreach (string file in Directory.GetFiles(folder, "*.xml").OrderBy(f => f, StringComparer.Ordinal))
-                        _parts.Items.Add(new BTCatalogueLeaf(file));
+                    {
+                        try
+                        {
+                            _parts.Items.Add(new BTCatalogueLeaf(file));
+                        }
+                        catch (Exception)
+                        {
+                        }
+                    }
                 }
             }
         }

@@ -1,6 +1,7 @@
 Imports System.Globalization
 Imports System.IO
 Imports System.Threading
+Imports System.Threading.Tasks
 
 Public Class BelriVanJobsTests
 
@@ -104,6 +105,28 @@ Public Class BelriVanJobsTests
         Assert.Equal("U1", area.ECTGeometryUnit1UniqueID)
         Assert.Same(doc.ECTConstructions(0), area.Construction)
         Assert.Same(doc.ECTWindowDoors(0), area.WindowsDoors(0).WindowDoor)
+    End Sub
+
+    <Fact>
+    Public Sub AFileThatIsNoDocumentIsRefused()
+        Dim file = Path.GetTempFileName()
+        Try
+            System.IO.File.WriteAllText(file, "<Settings><Language>de</Language></Settings>")
+            Dim load = Task.Run(Function() New BelriVanFactory().LoadBelriVanFromFile(file))
+            Dim ex = Assert.Throws(Of AggregateException)(Function() load.Wait(TimeSpan.FromSeconds(30)))
+            Assert.StartsWith("BelriVan_Deserialize:", ex.InnerException.Message)
+        Finally
+            System.IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AVersion0ThicknessListComesThroughTheUpgrade()
+        Dim xml = "<BelriVan><ECTMaterials><Item><Name>Brick</Name><UniqueID>M1</UniqueID><Addons><Quantity><Thickness>" &
+                  "<Values><PossibleThickness><float>0.25</float><float>0.38</float></PossibleThickness></Values>" &
+                  "</Thickness></Quantity><Physics /><Display /></Addons></Item></ECTMaterials></BelriVan>"
+        Dim doc = New BelriVanFactory().BelriVan_Deserialize(xml)
+        Assert.Equal(New Single() {0.25F, 0.38F}, doc.ECTMaterials(0).Addons.Quantity.Thickness.PossibleValues.Values)
     End Sub
 
     <Fact>
