@@ -5,8 +5,8 @@ namespace Rectangulator
     /// </summary>
     public class Point
     {
-        internal float _x;
-        internal float _y;
+        public float _x;
+        public float _y;
 
         public Point(float x, float y)
         {

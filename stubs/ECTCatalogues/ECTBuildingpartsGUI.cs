@@ -66,13 +66,15 @@ namespace TORRODOR.ECTBuildingpartsGUI
     {
         /// <summary>
         /// The filters hold type values keyed by their number; an empty one lets all through.
-        /// Returns the chosen part as a BelriVan document, or null on Cancel.
+        /// Returns the chosen part as a BelriVan document, with the catalogue's materials that it
+        /// names, or null on Cancel.
         /// </summary>
         public string Display(ECTBuildingpartsSession session, Collection constructionTypeFilter, Collection windowDoorTypeFilter, object owner, bool isNorririo)
         {
             List<string> names = new List<string>();
             List<BelriVanDocument> parts = new List<BelriVanDocument>();
-            foreach (BelriVanDocument document in ECTBuildingpartsSession.Documents(session.CataloguesPath))
+            List<BelriVanDocument> documents = ECTBuildingpartsSession.Documents(session.CataloguesPath);
+            foreach (BelriVanDocument document in documents)
             {
                 foreach (ECTConstruction construction in document.ECTConstructions ?? new ECTConstruction[0])
                 {
@@ -97,7 +99,42 @@ namespace TORRODOR.ECTBuildingpartsGUI
             }
             float? noThickness = null;
             int chosen = CatalogueListDialog.Choose("Building parts", names, ref noThickness);
-            return chosen < 0 ? null : parts[chosen].Serialize();
+            if (chosen < 0)
+                return null;
+            HashSet<string> named = new HashSet<string>(MaterialIDs(parts[chosen]));
+            foreach (ECTMaterial material in documents.SelectMany(d => d.ECTMaterials ?? new ECTMaterial[0]).Where(m => named.Contains(m.UniqueID)))
+                parts[chosen].AddECTMaterial(material);
+            return parts[chosen].Serialize();
+        }
+
+        /// <summary>
+        /// The IDs of the materials that the part's construction layers or window/door body name,
+        /// the links that SetReferences makes.
+        /// </summary>
+        private static IEnumerable<string> MaterialIDs(BelriVanDocument part)
+        {
+            foreach (ECTConstruction construction in part.ECTConstructions ?? new ECTConstruction[0])
+            {
+                foreach (ECTConstructionAddonsLayer layer in construction.Addons.Layers ?? new ECTConstructionAddonsLayer[0])
+                {
+                    foreach (ECTConstructionAddonsLayersMaterial material in layer.Materials ?? new ECTConstructionAddonsLayersMaterial[0])
+                    {
+                        yield return material.MaterialUniqueID;
+                        yield return material.BinderMaterialUniqueID;
+                    }
+                    foreach (ECTConstructionAddonsLayersInhomogeneousSettingsMaterials material in layer.InhomogeneousSettings?.Material ?? new ECTConstructionAddonsLayersInhomogeneousSettingsMaterials[0])
+                        yield return material.MaterialUniqueID;
+                }
+            }
+            foreach (ECTWindowDoor windowDoor in part.ECTWindowDoors ?? new ECTWindowDoor[0])
+            {
+                ECTWindowDoorAddonsBody body = windowDoor.Addons.Body;
+                yield return body.GlasMaterialUniqueID;
+                yield return body.FrameMaterialUniqueID;
+                yield return body.WindowbarMaterialUniqueID;
+                foreach (ECTWindowDoorAddonsBodyMaterial material in body.Materials ?? new ECTWindowDoorAddonsBodyMaterial[0])
+                    yield return material.MaterialUniqueID;
+            }
         }
 
         private static bool Passes(Collection filter, int type)

@@ -28,10 +28,13 @@ namespace ECTCatalogueGBRInterface.Tests
   </ECTMaterials>
   <ECTWindowDoors>
     <Item><WindowDoorType>EXTERNALWINDOW</WindowDoorType><Name>Window</Name><UniqueID>W1</UniqueID></Item>
-    <Item><WindowDoorType>EXTERNALDOOR</WindowDoorType><Name>Door</Name><UniqueID>W2</UniqueID></Item>
+    <Item><WindowDoorType>EXTERNALDOOR</WindowDoorType><Name>Door</Name><UniqueID>W2</UniqueID><Addons><Body><FrameMaterialUniqueID>M2</FrameMaterialUniqueID></Body></Addons></Item>
   </ECTWindowDoors>
   <ECTConstructions>
-    <Item><CounstructionType>EXTERNAL_WALL</CounstructionType><Name>Wall</Name><UniqueID>C1</UniqueID></Item>
+    <Item><CounstructionType>EXTERNAL_WALL</CounstructionType><Name>Wall</Name><UniqueID>C1</UniqueID><Addons><Layers>
+      <Item><Materials><Item><MaterialUniqueID>M1</MaterialUniqueID></Item></Materials></Item>
+      <Item><Materials><Item><MaterialUniqueID>M2</MaterialUniqueID></Item></Materials></Item>
+    </Layers></Addons></Item>
     <Item><CounstructionType>ROOF</CounstructionType><Name>Roof</Name><UniqueID>C2</UniqueID></Item>
   </ECTConstructions>
   <SchemaVersion>SchemaVersion_36</SchemaVersion>
@@ -92,6 +95,14 @@ namespace ECTCatalogueGBRInterface.Tests
             BelriVan document = BelriVan.Deserialize(part);
             Assert.Equal("W2", document.ECTWindowDoors.Single().UniqueID);
             Assert.Null(document.ECTConstructions);
+            Assert.Equal("M2", document.ECTMaterials.Single().UniqueID);
+
+            // The chosen wall comes with the materials of its layers, and links to them.
+            document = BelriVan.Deserialize(WithDialog(() => _interface.ShowBTCatalogue(_catalogue, "", ref constructions, ref windowDoors), (entries, thickness) => "Wall"));
+            document.SetReferences();
+            ECTConstructionAddonsLayer[] layers = document.ECTConstructions.Single().Addons.Layers;
+            Assert.Equal(new[] { "Brick", "Wool" }, layers.Select(l => l.Materials[0].Material.Name).ToArray());
+            Assert.Equal(2, document.ECTMaterials.Length);
 
             ENUMConstructionType[] none = { ENUMConstructionType.EXTERNAL_WALL, ENUMConstructionType.INTERNAL_WALL };
             ENUMWindowDoorType[] noDoors = { ENUMWindowDoorType.EXTERNALDOOR, ENUMWindowDoorType.INTERNALDOOR };
