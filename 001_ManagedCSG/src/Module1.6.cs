@@ -1000,10 +1000,12 @@ internal partial class Module1
         {
             do
             {
-                // The next node is read from bi after cae relinks it, so the walk follows chains
-                // as updated in dst.
-                for (bi = *(boost.unordered_detail.oy.bucket**)_It; bi != null; bi = *(boost.unordered_detail.oy.bucket**)bi)
+                // The next node is read from bi before cae relinks it into dst, so the walk stays
+                // on the source chain.
+                boost.unordered_detail.oy.bucket* next;
+                for (bi = *(boost.unordered_detail.oy.bucket**)_It; bi != null; bi = next)
                 {
+                    next = *(boost.unordered_detail.oy.bucket**)bi;
                     boost.unordered_detail.oy* h;
                     boost.unordered_detail.oy* i;
                     h = (boost.unordered_detail.oy*)((Byte*)dst + 4);

@@ -302,6 +302,8 @@ internal partial class Module1
                 do
                 {
                     boost.unordered_detail.DsTable.bucket* value;
+                    // The next link is read before LinkNodeToBucket rewrites it.
+                    boost.unordered_detail.DsTable.bucket* next = (boost.unordered_detail.DsTable.bucket*)*(int*)node;
                     if (node != null)
                     {
                         // The link points 8 bytes into the stored value, so the value starts 8
@@ -320,7 +322,7 @@ internal partial class Module1
                     // reduced modulo the destination bucket count.
                     uint index = (seed * 64u + second + (second >> 3) + (seed >> 2) - 1640531527u ^ seed) % (uint)*bucketCount;
                     LinkNodeToBucket(destination, node, (boost.unordered_detail.DsTable.bucket*)((int)(index * 4u) + *buckets));
-                    node = (boost.unordered_detail.DsTable.bucket*)*(int*)node;
+                    node = next;
                 }
                 while (node != null);
             }

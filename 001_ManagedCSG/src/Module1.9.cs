@@ -604,10 +604,10 @@ internal partial class Module1 {
         double* _Right = (double*)b;
         for (uint _Idx = 0; _Idx < 2u; _Idx++) {
             if (_Left[_Idx] != _Right[_Idx]) {
-                return true;
+                return false;
             }
         }
-        return false;
+        return true;
     }
 
     internal static unsafe carve.exception* ConstructKgException(carve.exception* a, d.kg* t) {
