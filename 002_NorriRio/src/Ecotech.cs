@@ -119,9 +119,11 @@ namespace NorriRio
         /// With completeProject the writer targets a temp file, and fileName gets one XML wrapped
         /// in ECTEPBDProject. That XML joins the equipment file, calc data, project data and
         /// geometry export. Without completeProject the writer's output goes straight to fileName.
+        /// The certificate settings are loaded first when they are not yet.
         /// </summary>
         public bool WriteEcotechProjectXML(string fileName, bool completeProject = true)
         {
+            if (completeProject && lECTEPBD2011HWKB == null && !InitHWKB()) return false;
             string outFile = completeProject ? Path.GetTempFileName() : fileName;
             EcotechWriter.EcotechWriter writer = new EcotechWriter.EcotechWriter(outFile, _globals);
             try
@@ -131,6 +133,7 @@ namespace NorriRio
             catch (Exception ex)
             {
                 _globals.LogException(ex, "Error generating Exportfile", false);
+                if (completeProject) File.Delete(outFile);
                 return false;
             }
 
@@ -147,6 +150,7 @@ namespace NorriRio
                 newStr += "</ECTEPBDProject>";
 
                 _globals.SaveStringToFile(newStr, fileName, true);
+                File.Delete(outFile);
             }
 
             // Debug mode moves the .norririo file that sits next to the temp output so it lands
@@ -291,10 +295,8 @@ namespace NorriRio
         /// </summary>
         public void KillECTSession()
         {
-            // Dropping the control as well means later calls that use BTCatalogueCntrl will throw
-            // until it is created again.
+            // The control stays, so InitECTSession can hand it the new session.
             _ectSession = null;
-            BTCatalogueCntrl = null;
         }
         #endregion
 
@@ -469,13 +471,14 @@ namespace NorriRio
             }
             // Every model row is rewritten as "<UID>.xml" so the folder mirrors the model exactly
             // after the clear above.
+            if (_geoData != null)
             foreach (GeometryDataSet.BuildingPartsRow row in _geoData.BuildingParts)
             {
                 ExportSingleBuildingPartXMLToDirectory(row, false);
             }
-            // With no parts there is nothing to refresh, and only the Init below reloads the
-            // control.
-            if (_geoData.BuildingParts.Count == 0)
+            // With no dataset or no parts there is nothing to refresh, and only the Init below
+            // reloads the control.
+            if (_geoData == null || _geoData.BuildingParts.Count == 0)
                 refresh = false;
             if (_ectSession == null) InitECTSession(_ecoBuildingspartPath);
             if (refresh && BTCatalogueCntrl.ECTBuildingpartsSession != null) BTCatalogueCntrl.Refresh();

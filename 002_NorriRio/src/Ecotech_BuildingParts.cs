@@ -62,21 +62,24 @@ namespace NorriRio
             if (bpRows.Length > 0)
             {
                 var row = bpRows[0] as GeometryDataSet.BuildingPartsRow;
-                // Both DateChanged values must parse as dates. Without that element the date
-                // getter returns an MD5 hash instead, and DateTime.Parse then throws to the
-                // caller.
-                DateTime dbDate = DateTime.Parse(GetLastChangedFromEnergyParam(row.XML));
-                DateTime newDate = DateTime.Parse(GetLastChangedFromEnergyParam(XML));
+                // Without a DateChanged element the date getter returns an MD5 hash instead, which
+                // does not parse and counts as the oldest date.
+                DateTime dbDate, newDate;
+                DateTime.TryParse(GetLastChangedFromEnergyParam(row.XML), out dbDate);
+                DateTime.TryParse(GetLastChangedFromEnergyParam(XML), out newDate);
                 string Tag = "";
                 if(!row.IsTagsNull())
                     Tag = row.Tags;
                 // The announced tag makes each warning appear at most once per part. A newer
                 // import replaces the model data; an older import only warns and keeps the
                 // project's version.
-                if (newDate > dbDate && _geoData.GetTagValue(Tag, GeoPropertyTags.EnergyPartUpdateAnnounced)==null)
+                if (newDate > dbDate)
                 {
-                    KryptonMessageBox.Show(Resources.Msg_ElmeTia_FoundUpdatedPart, Resources.Title_Hint, MessageBoxButtons.OK, MessageBoxIcon.Warning);
-                    Tag = _geoData.AddTag(Tag, GeoPropertyTags.EnergyPartUpdateAnnounced, "1");
+                    if (_geoData.GetTagValue(Tag, GeoPropertyTags.EnergyPartUpdateAnnounced) == null)
+                    {
+                        KryptonMessageBox.Show(Resources.Msg_ElmeTia_FoundUpdatedPart, Resources.Title_Hint, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                        Tag = _geoData.AddTag(Tag, GeoPropertyTags.EnergyPartUpdateAnnounced, "1");
+                    }
                     UpdateDBItems(XML, true);
                 }
                 if (dbDate > newDate && _geoData.GetTagValue(Tag, GeoPropertyTags.EnergyPartUpdateAnnounced) == null)
@@ -467,8 +470,7 @@ namespace NorriRio
             }
             catch
             {
-                // The hash is not a date, so DateTime.Parse in SaveBuildingPartToDB throws for
-                // such parts.
+                // The hash is not a date, so SaveBuildingPartToDB takes such parts as the oldest.
                 return _globals.GetMD5Hash(xml);  //if no DateChanged attribute given, generate one by md5-hash.
             }
         }

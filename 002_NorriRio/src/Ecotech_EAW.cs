@@ -170,6 +170,7 @@ namespace NorriRio
                     string msg = string.Format(Resources.Msg_ElmeTia_SingleErrorInEAWCalculation, countError);
                     if (countError > 1)
                         msg = string.Format(Resources.Msg_ElmeTia_MultipleErrorsInEAWCalculation, countError);
+                    ret.Dispose();
                     ret = Resources.EAWUnfinished;
                     using (Graphics g = Graphics.FromImage(ret))
                     {
@@ -177,12 +178,15 @@ namespace NorriRio
                         {
                             g.FillRectangle(b, 0, 0, ret.Width, ret.Height);
                         }
-                        StringFormat sFormat = new StringFormat();
-                        sFormat.Alignment = StringAlignment.Center;
-                        sFormat.LineAlignment = StringAlignment.Center;
-                        // The font scales with the image: 240 pixels high gives 20-point text.
-                        int size = ret.Height/12;
-                        g.DrawString(msg, new Font("Tahoma", size), Brushes.LightGreen, new RectangleF(0, 0, ret.Width, ret.Height), sFormat);
+                        using (StringFormat sFormat = new StringFormat())
+                        {
+                            sFormat.Alignment = StringAlignment.Center;
+                            sFormat.LineAlignment = StringAlignment.Center;
+                            // The font scales with the image: 240 pixels high gives 20-point text.
+                            int size = ret.Height/12;
+                            using (Font font = new Font("Tahoma", size))
+                                g.DrawString(msg, font, Brushes.LightGreen, new RectangleF(0, 0, ret.Width, ret.Height), sFormat);
+                        }
                     }
                     return ret;
                 }
@@ -190,14 +194,16 @@ namespace NorriRio
             try
             {
                 XmlDocument XeEEBResult = _globals.EcoEAWResult;
-                if (XeEEBResult == null) return null;
+                if (XeEEBResult == null) { ret.Dispose(); return null; }
                 // Label layout is in pixels and derived from the requested size. For 400×250 the
                 // third width argument is 400/8*5/4 = 62, and the spacing terms are 250/25 = 10
                 // and 250/100*2 = 4, using integer division.
-                ret = _ecCalc.LabelEAW.CreateLabelBitmap(
+                Bitmap label = _ecCalc.LabelEAW.CreateLabelBitmap(
                     (int)(width - 4),
                     (int)(height - 4), 3,
                     (int)((width / 8 * 5) / 4), height / 25, height / 25, height / 100 * 2, true, 0.45, 0.85, height / 25, false);
+                ret.Dispose();
+                ret = label;
             }
             catch (Exception exc)
             {
@@ -406,8 +412,8 @@ namespace NorriRio
         /// </summary>
         internal bool InitHWKB()
         {
-            // Returns false with no project and leaves lECTEPBD2011HWKB as it was.
-            if (_geoData.Projects.Count == 0) return false;
+            // Returns false with no dataset or project and leaves lECTEPBD2011HWKB as it was.
+            if (_geoData == null || _geoData.Projects.Count == 0) return false;
 
             if (AnlagePath == null) AnlagePath = _globals.EcoEAWAnlage;
 
@@ -488,7 +494,7 @@ namespace NorriRio
 
             if (_geoData.Projects[0].Country.ToLower() != "germany")
             {/*EAW AT/DEFAULT*/
-                if (lECTEPBD2011HWKB == null) InitHWKB();
+                if (lECTEPBD2011HWKB == null && !InitHWKB()) return false;
                 var ectData = lECTEPBD2011HWKB.ProjectData;
                 if (ectData.IsInputOk()) return true;
                 if (showDialog)

@@ -3,6 +3,7 @@ using System.Data;
 using System.Drawing;
 using System.Globalization;
 using System.IO;
+using System.Security;
 using System.Windows.Forms;
 using System.Xml;
 using System.Xml.XPath;
@@ -53,7 +54,7 @@ namespace NorriRio
             // the controls. Opening the dialog therefore changes the project even if it is then
             // cancelled.
             if (_ect.GeoData.Projects[0].IsBuildingYearNull())
-                _ect.GeoData.Projects[0].BuildingYear = DateTime.Now.Year.ToString(CultureInfo.InvariantCulture);
+                _ect.GeoData.Projects[0].BuildingYear = string.IsNullOrWhiteSpace(_globals.AppSettings.App_DefaultU_LU_BuildingYear) ? DateTime.Now.Year.ToString(CultureInfo.InvariantCulture) : _globals.AppSettings.App_DefaultU_LU_BuildingYear;
             tbBuildingYear.Text = _ect.GeoData.Projects[0].BuildingYear;
 
             if (_ect.GeoData.Projects[0].IsBuildingTypeNull())
@@ -218,27 +219,27 @@ namespace NorriRio
             // needs the same change there.
             string xml = "<?xml version=\"1.0\" encoding=\"UTF-8\"?>\n<ProjectEnergySettings>\n";
 
-            xml += "	<ProjectName>" + tbProjectName.Text + "</ProjectName>\n";
-            xml += "	<BuildingPart>" + tbBuildingPart.Text + "</BuildingPart>\n";
-            xml += "	<ZipCode>" + tbZipCode.Text + "</ZipCode>\n";
-            xml += "	<City>" + tbCity.Text + "</City>\n";
-            xml += "	<Street>" + tbStreet.Text + "</Street>\n";
-            xml += "	<HouseNumber>" + tbHouseNumber.Text + "</HouseNumber>\n";
-            xml += "	<PropertyNumber>" + tbPropertyNumber.Text + "</PropertyNumber>\n";
-            xml += "	<GWRNumber>" + tbGWRNumber.Text + "</GWRNumber>\n";
-            xml += "	<UserTitle>" + tbUserTitle.Text + "</UserTitle>\n";
-            xml += "	<UserFirstName>" + tbUserFirstName.Text + "</UserFirstName>\n";
-            xml += "	<UserName>" + tbUserName.Text + "</UserName>\n";
-            xml += "	<UserCompany>" + tbUserCompany.Text + "</UserCompany>\n";
-            xml += "	<CadastralDistrict>" + tbCadastralDistrict.Text + "</CadastralDistrict>\n";
-            xml += "	<CadastralNumber>" + tbCadastralNumber.Text + "</CadastralNumber>\n";
-            xml += "	<SeaHeight>" + tbSeaHeight.Text + "</SeaHeight>\n";
+            xml += "	<ProjectName>" + SecurityElement.Escape(tbProjectName.Text) + "</ProjectName>\n";
+            xml += "	<BuildingPart>" + SecurityElement.Escape(tbBuildingPart.Text) + "</BuildingPart>\n";
+            xml += "	<ZipCode>" + SecurityElement.Escape(tbZipCode.Text) + "</ZipCode>\n";
+            xml += "	<City>" + SecurityElement.Escape(tbCity.Text) + "</City>\n";
+            xml += "	<Street>" + SecurityElement.Escape(tbStreet.Text) + "</Street>\n";
+            xml += "	<HouseNumber>" + SecurityElement.Escape(tbHouseNumber.Text) + "</HouseNumber>\n";
+            xml += "	<PropertyNumber>" + SecurityElement.Escape(tbPropertyNumber.Text) + "</PropertyNumber>\n";
+            xml += "	<GWRNumber>" + SecurityElement.Escape(tbGWRNumber.Text) + "</GWRNumber>\n";
+            xml += "	<UserTitle>" + SecurityElement.Escape(tbUserTitle.Text) + "</UserTitle>\n";
+            xml += "	<UserFirstName>" + SecurityElement.Escape(tbUserFirstName.Text) + "</UserFirstName>\n";
+            xml += "	<UserName>" + SecurityElement.Escape(tbUserName.Text) + "</UserName>\n";
+            xml += "	<UserCompany>" + SecurityElement.Escape(tbUserCompany.Text) + "</UserCompany>\n";
+            xml += "	<CadastralDistrict>" + SecurityElement.Escape(tbCadastralDistrict.Text) + "</CadastralDistrict>\n";
+            xml += "	<CadastralNumber>" + SecurityElement.Escape(tbCadastralNumber.Text) + "</CadastralNumber>\n";
+            xml += "	<SeaHeight>" + SecurityElement.Escape(tbSeaHeight.Text) + "</SeaHeight>\n";
 
-            xml += "	<BuildingType>" + cbBuildingType.Text + "</BuildingType>\n";
-            xml += "	<BuildingYear>" + tbBuildingYear.Text + "</BuildingYear>\n";
-            xml += "	<ConstructionType>" + cbConstructionType.Text + "</ConstructionType>\n";
-            xml += "	<Province>" + cbProvince.Text + "</Province>\n";
-            xml += "	<Provision>" + cbProvision.Text + "</Provision>\n";
+            xml += "	<BuildingType>" + SecurityElement.Escape(cbBuildingType.Text) + "</BuildingType>\n";
+            xml += "	<BuildingYear>" + SecurityElement.Escape(tbBuildingYear.Text) + "</BuildingYear>\n";
+            xml += "	<ConstructionType>" + SecurityElement.Escape(cbConstructionType.Text) + "</ConstructionType>\n";
+            xml += "	<Province>" + SecurityElement.Escape(cbProvince.Text) + "</Province>\n";
+            xml += "	<Provision>" + SecurityElement.Escape(cbProvision.Text) + "</Provision>\n";
 
             xml += @"</ProjectEnergySettings>";
             return xml;

@@ -35,7 +35,8 @@ namespace NorriRio
                 Cursor = System.Windows.Forms.Cursors.WaitCursor;
                 if (_eawGUI == null)
                 {
-                    _elmeTia.InitEAWCalculation();
+                    _elmeTia.InitEAWGUI(false, true);
+                    _eawGUI = _elmeTia.eawGUI;
                 }
 
                 // The panel is shared through _elmeTia, so it is attached only when this host does

@@ -54,6 +54,15 @@ namespace NorriRio.Tests
             Assert.Null(project.PartRow("C2"));
             Assert.False(File.Exists(roof));
             Assert.Null(PartFile(project, "C2"));
+
+            // A session restarted as KillECTSession says lists the project's parts again; without
+            // a project the list drops them.
+            project.Ecotech.KillECTSession();
+            project.Ecotech.InitECTSession();
+            project.Ecotech.ExportBuildingPartsXMLToDirectory(true);
+            Assert.NotNull(PartFile(project, "C1"));
+            project.Ecotech.GeoData = null;
+            Assert.Null(PartFile(project, "C1"));
         }
 
         [Fact]
@@ -106,6 +115,14 @@ namespace NorriRio.Tests
                 project.Ecotech.SaveBuildingPartToDB(EnergyProject.Construction("C2", "Old roof", TORRODOR.BelriVan.ENUMConstructionType.ROOF, 0.9f, 2019), false);
                 Assert.Equal(0, dialogs.Unanswered);
             }
+            Assert.Equal("Roof", project.PartRow("C2").Name);
+
+            // A still newer one replaces it again, now without announcement; one without a date
+            // counts as the oldest.
+            project.Ecotech.SaveBuildingPartToDB(EnergyProject.Construction("C1", "Wall 2022", TORRODOR.BelriVan.ENUMConstructionType.EXTERNAL_WALL, 0.2f, 2022), false);
+            Assert.Equal("Wall 2022", project.PartRow("C1").Name);
+            string undated = System.Text.RegularExpressions.Regex.Replace(EnergyProject.Construction("C2", "Undated roof", TORRODOR.BelriVan.ENUMConstructionType.ROOF, 0.5f, 2021), "<DateChanged>.*</DateChanged>", "");
+            Assert.Same(project.PartRow("C2"), project.Ecotech.SaveBuildingPartToDB(undated, false));
             Assert.Equal("Roof", project.PartRow("C2").Name);
 
             // A new ID adds a row.

@@ -87,6 +87,10 @@ namespace NorriRio.Tests
             Assert.False(unaddressed.Ecotech.CheckProjectDataStatus(false));
             Assert.Equal(Resources().GetPixel(200, 30), unaddressed.Ecotech.GetEAWResultPicture(300, 200, true, false, true).GetPixel(200, 30));
             Assert.Null(unaddressed.Globals.EcoEAWResult);
+            // Stored settings that are no XML can't be loaded.
+            unaddressed.Geo.Projects[0].energySettings = "no settings";
+            unaddressed.Ecotech.lECTEPBD2011HWKB = null;
+            Assert.False(unaddressed.Ecotech.CheckProjectDataStatus(false));
         }
 
         private static Bitmap Resources()
@@ -123,6 +127,11 @@ namespace NorriRio.Tests
             Assert.Equal(pellets, project.Geo.Projects[0].energyEquipment);
             Assert.Contains("<ProjectData><Name>" + project.Geo.Projects[0].ProjectName + "</Name><Strasse>Hauptstrasse</Strasse>", project.Geo.Projects[0].energySettings);
             Assert.Contains("<CalcData><theta_i>20</theta_i>", project.Geo.Projects[0].energySettings);
+
+            // A dialog opened before the calculation panel exists makes it.
+            project.Ecotech.eawGUI = null;
+            using (new Dialogs(f => f.Close()))
+                Assert.Equal(DialogResult.Cancel, new eawGUIDlg(project.Ecotech).OpenDialog());
         }
 
         [Fact]

@@ -31,7 +31,9 @@ namespace NorriRio.Tests
             Assert.Equal(ENUMConstructionType.ROOF, areas[1].Construction.CounstructionType);
             Assert.True(File.Exists(Path.ChangeExtension(file, ".norririo")));
 
-            // The whole project joins the equipment and the settings around it.
+            // The whole project joins the equipment and the settings around it, which are loaded
+            // when they are not yet.
+            project.Ecotech.lECTEPBD2011HWKB = null;
             Assert.True(project.Ecotech.WriteEcotechProjectXML(file));
             XmlDocument whole = new XmlDocument();
             whole.Load(file);
@@ -110,12 +112,14 @@ namespace NorriRio.Tests
             // Defaults saved to an .epd document load into another form.
             Control<TextBox>(form, "tbStreet").Text = "Ringstrasse";
             Control<ComboBox>(form, "cbProvince").Text = "Wien";
+            Control<TextBox>(form, "tbUserCompany").Text = "Bau & <Partner>";
             string epd = (string)typeof(OIBSettings).GetMethod("SaveDataToXML", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, null);
             OIBSettings other = new OIBSettings(project.Ecotech);
             using (new Dialogs(Dialogs.Press("OK")))
                 typeof(OIBSettings).GetMethod("LoadFromXML", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(other, new object[] { epd });
             Assert.Equal("Wien", Control<ComboBox>(other, "cbProvince").Text);
             Assert.Equal("Innere Stadt", Control<TextBox>(other, "tbCadastralDistrict").Text);
+            Assert.Equal("Bau & <Partner>", Control<TextBox>(other, "tbUserCompany").Text);
 
             // OK writes the project row and the program's defaults.
             using (new Dialogs(f => Dialogs.Click(f, "btOK")))
