@@ -482,11 +482,11 @@ Public Class BelriVan
                             End If
                             '-------------------------- Material -------------------------
                             '-------------------------- InhomogeneousSetting-Material ----
-                            If Me.ECTConstructions(i).Addons.Layers(j).LayerType = ENUMLayerType.inhomogeneous AndAlso Not Me.ECTConstructions(i).Addons.Layers(j).InhomogeneousSettings.Material Is Nothing Then
+                            If Me.ECTConstructions(i).Addons.Layers(j).LayerType = ENUMLayerType.inhomogeneous AndAlso Not Me.ECTConstructions(i).Addons.Layers(j).InhomogeneousSettings Is Nothing AndAlso Not Me.ECTConstructions(i).Addons.Layers(j).InhomogeneousSettings.Material Is Nothing Then
                                 ' This block sits inside the Materials-not-Nothing test, so
                                 ' inhomogeneous materials are relinked only when the layer's
-                                ' Materials array is set. InhomogeneousSettings is dereferenced
-                                ' for every inhomogeneous layer.
+                                ' Materials array is set. An inhomogeneous layer without
+                                ' InhomogeneousSettings has nothing to relink here.
                                 For k = 0 To Me.ECTConstructions(i).Addons.Layers(j).InhomogeneousSettings.Material.Length - 1
                                     If Not Me.ECTConstructions(i).Addons.Layers(j).InhomogeneousSettings.Material(k) Is Nothing Then
                                         Me.ECTConstructions(i).Addons.Layers(j).InhomogeneousSettings.Material(k).Material = BelriVanM.gBelriVanUtils.FindMaterialByUniqueID(Me, Me.ECTConstructions(i).Addons.Layers(j).InhomogeneousSettings.Material(k).MaterialUniqueID)

@@ -24,10 +24,7 @@ Public Class ECTConstructionAddonsLayersCutToFallArea
     ''' </summary>
     Private countField As Single
     Private baseLengthOfShapeElementField As Single
-    ''' <summary>
-    ''' Typed as ENUMCutToFallAreaType; area multiplies by its underlying numeric value.
-    ''' </summary>
-    Private heightOfShapeElementField As ENUMCutToFallAreaType
+    Private heightOfShapeElementField As Single
     Private slopeField As Single
     Private thicknessField As Single
     Private slopeInputTypeField As ENUMCutToFallAreaType
@@ -93,11 +90,11 @@ Public Class ECTConstructionAddonsLayersCutToFallArea
         End Set
     End Property
 
-    Public Property HeightOfShapeElement() As ENUMCutToFallAreaType
+    Public Property HeightOfShapeElement() As Single
         Get
             Return heightOfShapeElementField
         End Get
-        Set(ByVal value As ENUMCutToFallAreaType)
+        Set(ByVal value As Single)
             heightOfShapeElementField = value
         End Set
     End Property

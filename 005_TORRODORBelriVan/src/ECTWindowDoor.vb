@@ -367,16 +367,16 @@ Imports System.Xml.Serialization
         End If
 
 
-        ' With direct input the glass is a single polygon over the full outer outline, not one
-        ' polygon per pane.
+        ' With direct input the glass is a single polygon over the whole inside of the frame, not
+        ' one polygon per pane.
         If Me.Addons.Body.InputType = ENUMInputType.Direkt Then
             lRahmenTEMP = New ECTWindowDoorAddonsBodyMaterial()
             lRahmenTEMP.Thickness = lvarglasd
             lRahmenTEMP.MaterialUniqueID = Me.Addons.Body.GlasMaterialUniqueID
-            lRahmenTEMP.AddPolygonPoint(0, 0)
-            lRahmenTEMP.AddPolygonPoint(0, L2) 'oben Links
-            lRahmenTEMP.AddPolygonPoint(L1, L2) 'oben Rechts
-            lRahmenTEMP.AddPolygonPoint(L1, 0) 'unten Rechts
+            lRahmenTEMP.AddPolygonPoint(0 + HR, 0 + HR)
+            lRahmenTEMP.AddPolygonPoint(0 + HR, L2 - HR) 'oben Links
+            lRahmenTEMP.AddPolygonPoint(L1 - HR, L2 - HR) 'oben Rechts
+            lRahmenTEMP.AddPolygonPoint(L1 - HR, 0 + HR) 'unten Rechts
             Me.Addons.Body.AddMaterial(lRahmenTEMP)
         ElseIf Me.Addons.Body.GlasMaterialUniqueID <> "" Then
             'Glas

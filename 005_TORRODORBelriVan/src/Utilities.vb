@@ -60,13 +60,12 @@ Public Module Utilities
                 vb_val = CType(i, Short)
             Case VariantType.Integer
                 DataType = VariantType.Integer
-                ' Integer input passes through Single, which keeps only 24 bits of mantissa, so
-                ' "16777217" becomes 16777216.
-                Dim tmps As Single = SafeCSng(str1, True)
-                If tmps = Single.MaxValue Then GoTo notValid
+                ' Integer input passes through Double, which holds every Integer exactly.
+                Dim tmpd As Double = SafeCDbl(str1, True)
+                If tmpd = Double.MaxValue Then GoTo notValid
                 ' actually, CEILING is right here, but that may result 2147483650, but
                 ' only a long up to 2147483647 is possible
-                lng = CType(tmps, Integer)
+                lng = CType(tmpd, Integer)
                 vb_val = CType(lng, Integer)
             Case VariantType.Single
                 DataType = VariantType.Single

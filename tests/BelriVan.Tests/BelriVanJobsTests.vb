@@ -46,7 +46,10 @@ Public Class BelriVanJobsTests
         Assert.Equal("W2", doc.ECTWindowDoors(1).UniqueID)
         Assert.Equal("U2", doc.ECTGeometries(0).ECTGeometryAreas(1).ECTGeometryUnit2UniqueID)
 
+        Dim cutToFall As New ECTConstructionAddonsLayersCutToFallArea With {.Typ = ENUMCutToFallAreaType.B, .HeightOfShapeElement = 2.5F, .BaseLengthOfShapeElement = 3}
+        doc.ECTConstructions(0).Addons.Layers(0).AddCutToFallArea(cutToFall)
         Dim construction = ECTConstruction.Deserialize(doc.ECTConstructions(0).Serialize())
+        Assert.Equal(3.75F, construction.Addons.Layers(0).CutToFallAreas(0).area)
         Assert.Equal(0.25F, construction.Addons.Layers(0).Thickness)
         Assert.Equal("M1", construction.Addons.Layers(0).Materials(0).MaterialUniqueID)
         Dim window = ECTWindowDoor.Deserialize(doc.ECTWindowDoors(0).Serialize())
@@ -78,6 +81,12 @@ Public Class BelriVanJobsTests
 
         doc.SetPictures()
         Assert.Equal(16, doc.ECTConstructions(0).Addons.Layers(0).CalcThermicPicture.Width)
+
+        ' An inhomogeneous layer without its settings still gets its material linked.
+        Dim inhomogeneous = LoadLibrary()
+        inhomogeneous.ECTConstructions(0).Addons.Layers(0).LayerType = ENUMLayerType.inhomogeneous
+        inhomogeneous.SetReferences()
+        Assert.Same(inhomogeneous.ECTMaterials(0), inhomogeneous.ECTConstructions(0).Addons.Layers(0).Materials(0).Material)
     End Sub
 
     <Fact>
@@ -165,6 +174,13 @@ Public Class BelriVanJobsTests
         Assert.Equal(0.5F, panes(0).Polygon(1).X - panes(0).Polygon(0).X, 4)
         Assert.Equal(0.63F, panes(1).Polygon(0).X, 4)
 
+        ' Direct input: the glass fills the frame's inside, its share of the whole the glass ratio.
+        window.Addons.Body.InputType = ENUMInputType.Direkt
+        window.Addons.Body.Glasratio = 0.7F
+        window.UpdateRectangleBody()
+        Dim glass = window.Addons.Body.Materials.Single(Function(m) m.MaterialUniqueID = "M2").Polygon
+        Assert.Equal(0.7F * 1.23F * 1.48F, (glass(2).X - glass(0).X) * (glass(2).Y - glass(0).Y), 4)
+
         window.Addons.Body.Width = 0
         window.UpdateRectangleBody()
         Assert.Null(window.Addons.Body.Materials)
@@ -177,6 +193,7 @@ Public Class BelriVanJobsTests
         Assert.Equal("/TEX/WOOD.PNG", globals.ExtractPath(BelriVanGlobals.TEXTUREPATH & "wood.png"))
         Assert.Equal("$$QUAVOLIODBPATH$$X", globals.ExtractPath(BelriVanGlobals.QUAVOLIOPATH & "x"))
         Assert.NotNull(globals.Textures)
+        Assert.Equal(16777217, CInt(Utilities.vb_val("16777217", VariantType.Integer)))
     End Sub
 
 End Class
