@@ -109,8 +109,8 @@ namespace NorriRio
                 // if only three edges then draw a triangle
                 if (points.Count == 3)
                 {
-                    GL.Begin(BeginMode.Triangles);
                     GL.PolygonMode(FaceMode.FrontAndBack, PolygonMode.Filled);
+                    GL.Begin(BeginMode.Triangles);
                 }
                 else // quads
                 {

@@ -170,13 +170,14 @@ namespace NorriRio
         {
           this.angleX += num1 / (float) num3;
           this.angleY += num2 / (float) num3;
-          this.Invalidate();
+          // Refresh paints the GL control at once; an Invalidate would wait for the loop to end.
+          this.glCGeo.Refresh();
           DateTime now;
           do
           {
             now = DateTime.Now;
           }
-          while (now.Ticks - ticks < 1000 / animFPS);
+          while (now.Ticks - ticks < TimeSpan.TicksPerSecond / animFPS);
           ticks = DateTime.Now.Ticks;
         }
       }
@@ -268,6 +269,10 @@ namespace NorriRio
       this.initActive = true;
       if (this.glCGeo != null)
         this.glCGeo.Dispose();
+      // InitializeComponent subscribes the control's own handlers again.
+      this.Load -= new EventHandler(this.GLGeoControl_Load);
+      this.Paint -= new PaintEventHandler(this.GLGeoControl_Paint);
+      this.Resize -= new EventHandler(this.GLGeoControl_Resize);
       this.InitializeComponent();
       this.glCGeo.Size = this.Size;
       this.glCGeo.Parent = (Control) this;
@@ -333,6 +338,7 @@ namespace NorriRio
       // depth-tested against them but write no depth, so they do not hide one another.
       this.GL.DepthMask((byte) 0);
       this.glScene.Render(this.GL, Scene.RenderMode.TranslucentOnly, -1, 0.0, false);
+      this.GL.DepthMask((byte) 1);
       try
       {
         this.GL.Flush();

@@ -39,7 +39,7 @@ namespace NorriRio
       {
         // Openings come after all areas in the list, and are dropped when they or their parent
         // area are deleted.
-        if (opening.GeoPropertiesRow != null && !opening.GeoPropertiesRow.IsTriangs3DNull() && (!opening.GeoPropertiesRow.Deleted && !opening.AreasRow.GeoPropertiesRow.Deleted))
+        if (opening.GeoPropertiesRow != null && !opening.GeoPropertiesRow.IsTriangs3DNull() && (!opening.GeoPropertiesRow.Deleted && (opening.AreasRow.GeoPropertiesRow == null || !opening.AreasRow.GeoPropertiesRow.Deleted)))
           elements.Add(this.GetElementFromGeoProperty(opening.GeoPropertiesRow));
       }
       return new Scene(elements);

@@ -97,8 +97,8 @@ namespace NorriRio
           {
             if (alphaReverse)
             {
-              int num = (int)element.Color.A;
-              alpha = (int)Math.Round((num - alphaFactor * (double)num) / (1.0 - alphaFactor * (double)num), 0);
+              double num = (double)element.Color.A / (double)byte.MaxValue;
+              alpha = (int)Math.Round((num - alphaFactor * num) / (1.0 - alphaFactor * num) * (double)byte.MaxValue, 0);
             }
             else
               alpha = (int)Math.Round(element.Color.A * alphaFactor, 0);

@@ -59,7 +59,8 @@ namespace NorriRio.Tests
         [Fact]
         public void SceneHoldsTheVisibleUndeletedFacesScaled()
         {
-            Scene scene = OpenedProject().Viewer.glScene;
+            MainForm project = OpenedProject();
+            Scene scene = project.Viewer.glScene;
             Assert.Equal(4, scene.Elements.Count);
             Assert.Equal(new[] { true, true, false, true }, scene.Elements.Select(e => e.IsEnabled).ToArray());
             Assert.Equal(new Point3D(10, 0, 5), scene.Elements[0].Triangles[0][2]);
@@ -70,12 +71,23 @@ namespace NorriRio.Tests
             Assert.Equal(8, scene.LengthY);
             Assert.Equal(new Point3D(5, 4, 2.5), scene.CenterPoint);
             Assert.Equal(5, scene.Radius);
+
+            // An opening whose area has no geometry properties is drawn too.
+            GeometryDataSet.AreasRow bare = (GeometryDataSet.AreasRow)project.GeoData.Areas.NewRow();
+            project.GeoData.Areas.Rows.Add(bare);
+            GeometryDataSet.OpeningsRow opening = (GeometryDataSet.OpeningsRow)project.GeoData.Openings.NewRow();
+            opening.GeoPropertiesRow = new DataRowFactory(project.GeoData).GeoProperty(null);
+            opening.AreasRow = bare;
+            project.GeoData.Openings.Rows.Add(opening);
+            Shape(opening.GeoPropertiesRow, "0,0,0 10,0,0 10,0,10", null, true, false);
+            Assert.Equal(5, new GeoSceneBuilder(project.GeoData).BuildScene().Elements.Count);
         }
 
         [Fact]
         public void ZoomExtentsFitsTheSceneAndRotateToTurnsToTheView()
         {
-            GLGeoControl viewer = OpenedProject().Viewer;
+            MainForm window = OpenedProject();
+            GLGeoControl viewer = window.Viewer;
             // Opening a project zooms to its extents: Radius / sin(22.5 degrees), plus one radius.
             Vector3D eye = Field<Vector3D>(viewer, "eyeOffset");
             Assert.Equal(0, eye.X, 4);
@@ -90,6 +102,24 @@ namespace NorriRio.Tests
             Assert.Equal(0f, Field<float>(viewer, "angleX"));
             Assert.Equal(323.13, Field<float>(viewer, "angleY"), 2);
             Assert.Equal(5 / Math.Sin(Math.PI / 8) + 5, Field<Vector3D>(viewer, "eyeOffset").Z, 4);
+
+            // Back, shown and animated at 100 frames a second: 53 steps, each drawn, take 0.53 s.
+            window.Show();
+            int frames = 0;
+            Field<System.Windows.Forms.Control>(viewer, "glCGeo").Paint += delegate { frames++; };
+            System.Diagnostics.Stopwatch watch = System.Diagnostics.Stopwatch.StartNew();
+            viewer.RotateTo(new Vector3D(0, -1, 0), 100);
+            Assert.InRange(watch.ElapsedMilliseconds, 520, 5000);
+            Assert.InRange(frames, 53, 200);
+            Assert.Equal(270f, Field<float>(viewer, "angleY"));
+
+            // Each resize rebuilds the GL control; the viewer keeps one Resize handler of its own.
+            GLGeoControl resized = new GLGeoControl();
+            for (int i = 1; i <= 3; i++)
+                Field<System.Windows.Forms.Control>(resized, "glCGeo").Size = new System.Drawing.Size(100 + i, 100);
+            object resizeKey = typeof(System.Windows.Forms.Control).GetField("ResizeEvent", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
+            System.ComponentModel.EventHandlerList events = (System.ComponentModel.EventHandlerList)typeof(System.ComponentModel.Component).GetProperty("Events", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(resized);
+            Assert.Single(events[resizeKey].GetInvocationList());
         }
     }
 }
