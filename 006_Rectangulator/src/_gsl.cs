@@ -289,11 +289,12 @@ namespace Rectangulator
 
 		protected virtual unsafe void Dispose(bool disposing)
 		{
-			// Native memory is released only on explicit Dispose, and a second Dispose frees the
-			// same pointer again.
+			// Native memory is released only on explicit Dispose; the pointer is cleared, so a
+			// second Dispose frees nothing.
 			if (disposing)
 			{
 				Module1.free((void*)this._points);
+				this._points = null;
 				return;
 			}
 		}
