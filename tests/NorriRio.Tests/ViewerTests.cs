@@ -109,6 +109,8 @@ namespace NorriRio.Tests
             Field<System.Windows.Forms.Control>(viewer, "glCGeo").Paint += delegate { frames++; };
             System.Diagnostics.Stopwatch watch = System.Diagnostics.Stopwatch.StartNew();
             viewer.RotateTo(new Vector3D(0, -1, 0), 100);
+            // Closed at once, so that its pipe does not answer the connector test.
+            window.Close();
             Assert.InRange(watch.ElapsedMilliseconds, 520, 5000);
             Assert.InRange(frames, 53, 200);
             Assert.Equal(270f, Field<float>(viewer, "angleY"));
