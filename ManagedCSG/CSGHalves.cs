@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Media.Media3D;
-using static Module1;
+using static NativeCSG;
 
 namespace ManagedCSG
 {
@@ -52,7 +52,7 @@ namespace ManagedCSG
         {
             List<Point3D> vertices = new List<Point3D>();
             double* xyz = stackalloc double[3];
-            int count = (int)GetVerticeCount();
+            int count = GetVertexCount();
             for (int i = 0; i < count; i++)
             {
                 face_vertex(_face, i, xyz);

@@ -2,8 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Runtime.ExceptionServices;
 using System.Windows.Media.Media3D;
-using std;
-using static Module1;
+using static NativeCSG;
 
 namespace ManagedCSG
 {
@@ -93,11 +92,11 @@ namespace ManagedCSG
             }
         }
 
-        private unsafe ValueType GetVerticeCount()
+        private unsafe int GetVertexCount()
         {
             // The face's word at byte offset 4 starts a begin/end pointer pair; shifting the span
             // right by 2 gives the count of 4-byte entries, so a 12-byte span means 3 vertices.
-            int* vec = (int*) (VectorProxy*) ((byte*) _face + 4);
+            int* vec = (int*) ((byte*) _face + 4);
             return (vec[1] - vec[0]) >> 2;
         }
 

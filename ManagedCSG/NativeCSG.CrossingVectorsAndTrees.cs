@@ -1,7 +1,7 @@
 using System;
 using System.Runtime.InteropServices;
 
-internal partial class Module1
+internal partial class NativeCSG
 {
     /// <summary>
     /// Appends one double to a vector laid out as three 32-bit words: begin at offset 0, end at 4,

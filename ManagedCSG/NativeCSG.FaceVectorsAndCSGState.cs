@@ -1,6 +1,6 @@
 using System.Runtime.InteropServices;
 
-internal partial class Module1
+internal partial class NativeCSG
 {
 	/// <summary>
 	/// Computes left × right. All three components are read into locals before result is written,

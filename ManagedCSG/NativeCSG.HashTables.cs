@@ -1,4 +1,4 @@
-internal unsafe partial class Module1
+internal unsafe partial class NativeCSG
 {
     internal static FaceLoopRef* ReadSizeInto(MeshVector* vector, FaceLoopRef* result)
     {

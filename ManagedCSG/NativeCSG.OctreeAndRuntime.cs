@@ -2,7 +2,7 @@ using System;
 using System.Runtime.InteropServices;
 using System.Security;
 
-internal partial class Module1 {
+internal partial class NativeCSG {
 
     /// <summary>
     /// The three pointers are nulled even when no buffer was held, so a second call finds _Myfirst

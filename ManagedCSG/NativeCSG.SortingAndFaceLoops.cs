@@ -1,6 +1,6 @@
 using System.Runtime.InteropServices;
 
-internal partial class Module1
+internal partial class NativeCSG
 {
     /// <summary>
     /// The words are begin, last and end of storage. Storage is freed only when begin is set, and

@@ -1,7 +1,7 @@
 using System;
 using System.Runtime.InteropServices;
 
-internal unsafe partial class Module1
+internal unsafe partial class NativeCSG
 {
     /// <summary>
     /// Returns the next byte without consuming it, or -1 when no byte can be read. The read area is

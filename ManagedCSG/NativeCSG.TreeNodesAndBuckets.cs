@@ -2,7 +2,7 @@ using System;
 using System.Runtime.InteropServices;
 using System.Security;
 
-internal partial class Module1
+internal partial class NativeCSG
 {
 
     internal unsafe static SByte* NodeValuePointer(std.ph._Node* _Pnode)

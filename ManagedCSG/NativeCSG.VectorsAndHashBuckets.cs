@@ -4,7 +4,7 @@ using boost.unordered_detail;
 using carve.mesh;
 using carve.geom;
 
-unsafe internal partial class Module1
+unsafe internal partial class NativeCSG
 {
     /// <summary>
     /// Only the first int of each key is compared.

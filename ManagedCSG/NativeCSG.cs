@@ -6,7 +6,7 @@ using System.Runtime.CompilerServices;
 
 using nint = System.Int32;
 
-internal unsafe partial class Module1
+internal unsafe partial class NativeCSG
 {
     /// <summary>
     /// FixedAddressValueType keeps each of these statics at one fixed address, so native code may

@@ -1,11 +1,11 @@
 // Stand-in declarations for the native functions of the carve CSG engine (with the MSVC STL and
-// boost) that Module1.2-Module1.9 call and no part declares. They are bound to the native
+// boost) that the NativeCSG helpers call and no part declares. They are bound to the native
 // stand-in library (stubs/ManagedCSG/native), which does not export them: nothing public reaches
 // the helpers that call them.
 using System;
 using System.Runtime.InteropServices;
 
-internal unsafe partial class Module1
+internal unsafe partial class NativeCSG
 {
     internal const string Native = "managedcsg_native";
 
@@ -20,7 +20,7 @@ internal unsafe partial class Module1
     internal static int FaceBlockVtable;
 
     /// <summary>
-    /// The 32-bit code of Module1.3 hands addresses to delete as int.
+    /// The 32-bit code of NativeCSG.VectorsAndHashBuckets hands addresses to delete as int.
     /// </summary>
     internal static void delete(int p0) { delete((void*)p0); }
     internal static void delete(uint p0) { delete((void*)p0); }

@@ -1,7 +1,7 @@
 // Stand-in declarations for the native types of the carve CSG library, the MSVC STL and boost
-// that Module1.2-Module1.9 (recovered helpers of the native engine) name. Nothing public reaches
+// that the NativeCSG helpers (ManagedCSG/NativeCSG.*.cs) name. Nothing public reaches
 // those helpers, so the types are empty, but for the enums, fields and classes the code uses.
-// Module1.2, 1.5 and 1.6 name some of these types without their namespace.
+// The streams, hash-table and tree-node pieces name some of these types without their namespace.
 global using CrVector = std.CrVector;
 global using CursorIterator = std.CursorIterator;
 global using DisjointElement = carve.djset.djset.DisjointElement;
