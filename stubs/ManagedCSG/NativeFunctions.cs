@@ -26,7 +26,7 @@ internal unsafe partial class NativeCSG
     internal static void delete(uint p0) { delete((void*)p0); }
 
     /// <summary>
-    /// std.aw is the same native ostream as std.LocaleHandle, under another recovered name.
+    /// std.aw is the same native ostream as std.LocaleHandle, under another name.
     /// </summary>
     internal static std.LocaleHandle* edo(std.aw* p0, int p1) { return edo((std.LocaleHandle*)p0, p1); }
 
