@@ -30,7 +30,7 @@ namespace NorriRio
         private string _ecoBuildingspartPath = null;
         private string _ecoDBPath = null;
         private string _ecoCataloguesPath = null;
-        private string _ecoTeturesPath = null;
+        private string _ecoTexturesPath = null;
         private string _ecoRessourcePath = null;
         #endregion
         #region public Events
@@ -44,7 +44,7 @@ namespace NorriRio
 
         internal Globals _globals = null;
         /// <summary>
-        /// Globalt Geometry Dataset (access to datamodel)
+        /// Global Geometry Dataset (access to datamodel)
         /// </summary>
         private GeometryDataSet _geoData = null;
 
@@ -80,7 +80,7 @@ namespace NorriRio
         private static string _minEcotechVersion = "3.3.1030";
         #endregion
 
-        #region Construnctor
+        #region Constructor
 
         /// <summary>
         /// Builds the catalogue control and hooks its events before the session starts, because
@@ -251,15 +251,15 @@ namespace NorriRio
                         _ecoCataloguesPath = _ecoDBPath + "\\" + "AT" + @"\";
                     else
                         _ecoCataloguesPath = _ecoDBPath + "\\" + "AT" + @"_norririo\";
-                    _ecoTeturesPath = _ecoDBPath + "\\" + "AT" + @"\" + "textures" + @"\";
+                    _ecoTexturesPath = _ecoDBPath + "\\" + "AT" + @"\" + "textures" + @"\";
                     break;
                 case "germany":
                     _ecoCataloguesPath = _ecoDBPath + "\\" + "DE" + @"\";
-                    _ecoTeturesPath = _ecoDBPath + "\\" + "DE" + @"\" + "textures" + @"\";
+                    _ecoTexturesPath = _ecoDBPath + "\\" + "DE" + @"\" + "textures" + @"\";
                     break;
             }
             _globals.SendTraceMsg("ECTCataloguesPath set to: " + _ecoCataloguesPath);
-            _globals.SendTraceMsg("ECTTexturesPath set to: " + _ecoTeturesPath);
+            _globals.SendTraceMsg("ECTTexturesPath set to: " + _ecoTexturesPath);
         }
 
         /// <summary>
@@ -279,7 +279,7 @@ namespace NorriRio
                 // GetDirectoryName on a path ending in a separator returns the folder itself.
                 // "C:\Tmp\P1\" gives "C:\Tmp\P1".
                 _ectSession = new ECTBuildingpartsSession(_ecoCataloguesPath,
-                    _ecoBuildingspartPath.TrimEnd('\\', '/'), _ecoTeturesPath);
+                    _ecoBuildingspartPath.TrimEnd('\\', '/'), _ecoTexturesPath);
                 //Catalog initial reload
                 BTCatalogueCntrl.Init(_ectSession, true);
             }
@@ -302,7 +302,7 @@ namespace NorriRio
 
 
 
-        #region Cantalogue Events
+        #region Catalogue Events
 
         /// <summary>
         /// The leaf's key is the part file's path. A file under TempPath is a project part and
@@ -312,27 +312,27 @@ namespace NorriRio
         private void BTCatalogueCntrl_BTChanged(TORRODOR.ECTBuildingpartsGUI.BTCatalogueLeaf Bt)
         {
             var myExportString = "";
-            string filPath = Bt.PrimKeyCondition.ToString();
+            string filePath = Bt.PrimKeyCondition.ToString();
             // Backslashes are removed from both sides before the containment test, so
             // trailing-separator differences do not matter.
-            bool itsOne = filPath.Replace("\\","").Contains(_globals.TempPath.Replace("\\",""));
+            bool isProjectPart = filePath.Replace("\\","").Contains(_globals.TempPath.Replace("\\",""));
 
             try
             {
-                StreamReader tx = new StreamReader(filPath);
+                StreamReader tx = new StreamReader(filePath);
                 myExportString = tx.ReadToEnd();
                 tx.Close();
             }
             catch (Exception exc)
             {
-                _globals.LogException(exc, "Failed to read BuildingPart from file: " + filPath, false);
+                _globals.LogException(exc, "Failed to read BuildingPart from file: " + filePath, false);
                 myExportString = "";
             }
 
             // An empty string means the file could not be read, and nothing is changed.
             if (!string.IsNullOrEmpty(myExportString))
             {
-                if (itsOne)
+                if (isProjectPart)
                 {
                     UpdateDBItems(myExportString);
                 }
@@ -385,17 +385,17 @@ namespace NorriRio
         private void BTCatalogueCntrl_BTDelete(BTCatalogueLeaf Bt)
         {
             var myExportString = "";
-            string filPath = Bt.PrimKeyCondition.ToString();
+            string filePath = Bt.PrimKeyCondition.ToString();
 
             try
             {
-                StreamReader tx = new StreamReader(filPath);
+                StreamReader tx = new StreamReader(filePath);
                 myExportString = tx.ReadToEnd();
                 tx.Close();
             }
             catch (Exception exc)
             {
-                _globals.LogException(exc, "Failed to read BuildingPart from file: " + filPath, false);
+                _globals.LogException(exc, "Failed to read BuildingPart from file: " + filePath, false);
                 myExportString = "";
             }
 
@@ -414,7 +414,7 @@ namespace NorriRio
                 GeometryDataSet.BuildingPartsRow bpRow = bpRows[0] as GeometryDataSet.BuildingPartsRow;
                 _geoData.BuildingParts.RemoveBuildingPartsRow(bpRow);
             }
-            File.Delete(filPath);
+            File.Delete(filePath);
             RefreshCatalogue();
             BTCatalogueCntrl_BtSelected(null);
         }
@@ -428,24 +428,24 @@ namespace NorriRio
         {
             var myExportString = "";
             if (Bt == null) return;
-            string filPath = Bt.PrimKeyCondition.ToString();
-            bool itsOne = filPath.Replace("\\", "").Contains(_globals.TempPath.Replace("\\", ""));
+            string filePath = Bt.PrimKeyCondition.ToString();
+            bool isProjectPart = filePath.Replace("\\", "").Contains(_globals.TempPath.Replace("\\", ""));
 
             try
             {
-                StreamReader tx = new StreamReader(filPath);
+                StreamReader tx = new StreamReader(filePath);
                 myExportString = tx.ReadToEnd();
                 tx.Close();
             }
             catch (Exception exc)
             {
-                _globals.LogException(exc, "Failed to read BuildingPart from file: " + filPath, false);
+                _globals.LogException(exc, "Failed to read BuildingPart from file: " + filePath, false);
                 myExportString = "";
             }
 
-            if (itsOne)
+            if (isProjectPart)
             {
-                File.Delete(filPath);
+                File.Delete(filePath);
                 SaveBuildingPartToDB(myExportString, false);
             }
         }
