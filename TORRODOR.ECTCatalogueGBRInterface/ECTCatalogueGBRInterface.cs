@@ -44,10 +44,8 @@ namespace TORRODOR.ECTCatalogueGBRInterface
 
         public string ShowBSCatalogue(string pCataloguesPath, string pTexturesPath, ref ENUMConstructionType[] pConstructionTypeFilter, ref ENUMWindowDoorType[] pWindowDoorTypeFilter, ref ECTMaterialAddonsMaterialType[] pMaterialTypeFilter, ref string retBelriVanStr, ref float retDicke, float pPreselectedDicke, bool pShowThickness)
         {
-            string @string = default;
             // The second argument is always passed as an empty string.
-            ECTBuildingpartsSession ECTBuildingpartsGlobals = new ECTBuildingpartsGUI.ECTBuildingpartsSession(pCataloguesPath, "", pTexturesPath);
-            int i;
+            ECTBuildingpartsSession session = new ECTBuildingpartsSession(pCataloguesPath, "", pTexturesPath);
             HashSet<ENUMConstructionType> constructionTypeFilterHS = new HashSet<ENUMConstructionType>();
             HashSet<ENUMWindowDoorType> windowDoorTypeFilterHS = new HashSet<ENUMWindowDoorType>();
             HashSet<ECTMaterialAddonsMaterialType> materialTypeFilterHS = new HashSet<ECTMaterialAddonsMaterialType>();
@@ -56,149 +54,126 @@ namespace TORRODOR.ECTCatalogueGBRInterface
             // collapse because the target is a HashSet.
             if (pConstructionTypeFilter != null)
             {
-                int loopTo = pConstructionTypeFilter.Length - 1;
                 // Starts at index 1, so element 0 of each filter array is never read; an array of
                 // length 1 gives an empty filter. The other two filter loops below skip index 0
                 // the same way.
-                for (i = 1; i <= loopTo; i++)
+                for (int i = 1; i < pConstructionTypeFilter.Length; i++)
                     constructionTypeFilterHS.Add(pConstructionTypeFilter[i]);
             }
 
             if (pWindowDoorTypeFilter != null)
             {
-                int loopTo1 = pWindowDoorTypeFilter.Length - 1;
-                for (i = 1; i <= loopTo1; i++)
+                for (int i = 1; i < pWindowDoorTypeFilter.Length; i++)
                     windowDoorTypeFilterHS.Add(pWindowDoorTypeFilter[i]);
             }
 
             if (pMaterialTypeFilter != null)
             {
-                int loopTo2 = pMaterialTypeFilter.Length - 1;
-                for (i = 1; i <= loopTo2; i++)
+                for (int i = 1; i < pMaterialTypeFilter.Length; i++)
                     materialTypeFilterHS.Add(pMaterialTypeFilter[i]);
             }
 
-            {
-                BSCatalogueFRM withBlock = new BSCatalogueFRM();
-                withBlock.Display(ECTBuildingpartsGlobals, ref retBelriVanStr, ref retDicke, constructionTypeFilterHS, windowDoorTypeFilterHS, materialTypeFilterHS, pPreselectedDicke, pShowThickness, false, null, false);
-            }
+            new BSCatalogueFRM().Display(session, ref retBelriVanStr, ref retDicke, constructionTypeFilterHS, windowDoorTypeFilterHS, materialTypeFilterHS, pPreselectedDicke, pShowThickness, false, null, false);
 
             // Always returns null: the selection comes back through retBelriVanStr and the
             // thickness through retDicke, both filled by Display.
-            return @string;
+            return null;
         }
 
 
         public string ShowBTCatalogue(string pCataloguesPath, string pTexturesPath, ref ENUMConstructionType[] pConstructionTypeFilter, ref ENUMWindowDoorType[] pWindowDoorTypeFilter)
         {
-            string @string = default;
-            ECTBuildingpartsSession ECTBuildingpartsGlobals = new ECTBuildingpartsGUI.ECTBuildingpartsSession(pCataloguesPath, "", pTexturesPath);
-            int i;
+            ECTBuildingpartsSession session = new ECTBuildingpartsSession(pCataloguesPath, "", pTexturesPath);
             Collection constructionTypeFilterColl = new Collection();
             Collection windowDoorTypeFilterColl = new Collection();
 
             if (pConstructionTypeFilter != null)
             {
-                int loopTo = pConstructionTypeFilter.Length - 1;
                 // Same 1-based start as the BS filters, so element 0 is skipped.
-                for (i = 1; i <= loopTo; i++)
+                for (int i = 1; i < pConstructionTypeFilter.Length; i++)
                     constructionTypeFilterColl.Add(pConstructionTypeFilter[i], Conversions.ToString((int)pConstructionTypeFilter[i]));
             }
 
             if (pWindowDoorTypeFilter != null)
             {
-                int loopTo1 = pWindowDoorTypeFilter.Length - 1;
-                for (i = 1; i <= loopTo1; i++)
+                for (int i = 1; i < pWindowDoorTypeFilter.Length; i++)
                     windowDoorTypeFilterColl.Add(pWindowDoorTypeFilter[i], Conversions.ToString((int)pWindowDoorTypeFilter[i]));
             }
 
-            {
-                var withBlock = new TORRODOR.ECTBuildingpartsGUI.BTCatalogueFRM();
-                // Unlike ShowBSCatalogue, the selection is the return value of Display.
-                @string = withBlock.Display(ECTBuildingpartsGlobals, constructionTypeFilterColl, windowDoorTypeFilterColl, null, false);
-            }
-
-            return @string;
+            // Unlike ShowBSCatalogue, the selection is the return value of Display.
+            return new BTCatalogueFRM().Display(session, constructionTypeFilterColl, windowDoorTypeFilterColl, null, false);
         }
 
         public string ShowHVACCatalogue(string pCataloguesPath, ref enum_CatalogueItemType[] CatalogueItemTypes, ContentControl pOwner = null, bool pIsNorririo = false)
         {
-            string @string = default;
             // Only the catalogue path is given; the first and third arguments are always empty
             // strings.
-            BelriVanGlobals BelriVanGlobals = new BelriVanGlobals("", pCataloguesPath, "");
-            {
-                var withBlock = new TORRODOR.ECTHVACCatalogue.ECTHVACCatalogue();
-                ECTHVACCatalogueItemType[] EcTHVACCatalogueItemTypes;
-                // Sized from the upper bound, so it has exactly as many slots as
-                // CatalogueItemTypes, e.g. an upper bound of 2 gives 3 elements.
-                // Information.UBound throws when CatalogueItemTypes is null, so this method needs
-                // a non-null array.
-                EcTHVACCatalogueItemTypes = new ECTHVACCatalogueItemType[Information.UBound(CatalogueItemTypes, 1) + 1];
-                int i, UBound;
-                UBound = Information.UBound(CatalogueItemTypes, 1);
+            BelriVanGlobals globals = new BelriVanGlobals("", pCataloguesPath, "");
+            // Information.UBound throws when CatalogueItemTypes is null, so this method needs a
+            // non-null array.
+            int upperBound = Information.UBound(CatalogueItemTypes, 1);
+            // Sized from the upper bound, so it has exactly as many slots as CatalogueItemTypes,
+            // e.g. an upper bound of 2 gives 3 elements.
+            ECTHVACCatalogueItemType[] itemTypes = new ECTHVACCatalogueItemType[upperBound + 1];
 
-                // Unlike the building-part filters, this loop starts at index 0 and maps every
-                // element.
-                for (i = 0; i <= UBound; i++)
-                    EcTHVACCatalogueItemTypes[i] = mapCatalogueItemTypeToECTHVACCatalogueCatalogueItemType(CatalogueItemTypes[i]);
+            // Unlike the building-part filters, this loop starts at index 0 and maps every
+            // element.
+            for (int i = 0; i <= upperBound; i++)
+                itemTypes[i] = MapCatalogueItemType(CatalogueItemTypes[i]);
 
-                @string = withBlock.Display(BelriVanGlobals, EcTHVACCatalogueItemTypes, pOwner, pIsNorririo);
-            }
-
-            return @string;
+            return new ECTHVACCatalogue.ECTHVACCatalogue().Display(globals, itemTypes, pOwner, pIsNorririo);
         }
 
         /// <summary>
         /// Translates the COM-facing enum into the catalogue library's enum by name, one case per
         /// member.
         /// </summary>
-        private ECTHVACCatalogueItemType mapCatalogueItemTypeToECTHVACCatalogueCatalogueItemType(enum_CatalogueItemType penum_CatalogueItemType)
+        private ECTHVACCatalogueItemType MapCatalogueItemType(enum_CatalogueItemType itemType)
         {
             // Any input value outside the cases below keeps this default, so an unknown integer
             // maps to Heizkessel_2011 instead of failing.
-            ECTHVACCatalogueItemType ECTHVACCatalogueItemType = ECTHVACCatalogueItemType.Heizkessel_2011;
+            ECTHVACCatalogueItemType mapped = ECTHVACCatalogueItemType.Heizkessel_2011;
 
-            switch (penum_CatalogueItemType)
+            switch (itemType)
             {
                 case enum_CatalogueItemType.Waermepumpe_2011:
                     {
-                        ECTHVACCatalogueItemType = ECTHVACCatalogueItemType.Waermepumpe_2011;
+                        mapped = ECTHVACCatalogueItemType.Waermepumpe_2011;
                         break;
                     }
 
                 case enum_CatalogueItemType.Lueftungsgeraet_2011:
                     {
-                        ECTHVACCatalogueItemType = ECTHVACCatalogueItemType.Lueftungsgeraet_2011;
+                        mapped = ECTHVACCatalogueItemType.Lueftungsgeraet_2011;
                         break;
                     }
 
                 case enum_CatalogueItemType.Lueftungsgeraet_2007:
                     {
-                        ECTHVACCatalogueItemType = ECTHVACCatalogueItemType.Lueftungsgeraet_2007;
+                        mapped = ECTHVACCatalogueItemType.Lueftungsgeraet_2007;
                         break;
                     }
 
                 case enum_CatalogueItemType.Heizkessel_2011:
                     {
-                        ECTHVACCatalogueItemType = ECTHVACCatalogueItemType.Heizkessel_2011;
+                        mapped = ECTHVACCatalogueItemType.Heizkessel_2011;
                         break;
                     }
 
                 case enum_CatalogueItemType.Solarthermie_2011:
                     {
-                        ECTHVACCatalogueItemType = ECTHVACCatalogueItemType.Solarthermie_2011;
+                        mapped = ECTHVACCatalogueItemType.Solarthermie_2011;
                         break;
                     }
 
                 case enum_CatalogueItemType.Photovoltaic_2011:
                     {
-                        ECTHVACCatalogueItemType = ECTHVACCatalogueItemType.Photovoltaic_2011;
+                        mapped = ECTHVACCatalogueItemType.Photovoltaic_2011;
                         break;
                     }
             }
 
-            return ECTHVACCatalogueItemType;
+            return mapped;
         }
 
         /// <summary>
