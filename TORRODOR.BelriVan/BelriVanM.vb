@@ -10,9 +10,9 @@ Public Module BelriVanM
     ''' <summary>
     ''' Returns "" for a type not listed here.
     ''' </summary>
-    Public Function GetConstructionTypeText(pCounstructionType As ENUMConstructionType, Optional Plural As Boolean = False) As String
+    Public Function GetConstructionTypeText(pConstructionType As ENUMConstructionType, Optional Plural As Boolean = False) As String
         GetConstructionTypeText = ""
-        Select Case pCounstructionType
+        Select Case pConstructionType
             Case ENUMConstructionType.EXTERNAL_WALL
                 GetConstructionTypeText = IIf(Plural = False, "Außenwand", "Außenwände")
             Case ENUMConstructionType.EXTERNAL_WALL_REAR_VENTILATED
@@ -59,8 +59,8 @@ Public Module BelriVanM
     ''' Inner surface resistance in m²·K/W: 0.13 for horizontal heat flow, 0.10 for upward, 0.17 for
     ''' downward.
     ''' </summary>
-    Public Function GetRsiValue(pCounstructionType As ENUMConstructionType) As Single
-        Select Case pCounstructionType
+    Public Function GetRsiValue(pConstructionType As ENUMConstructionType) As Single
+        Select Case pConstructionType
             Case ENUMConstructionType.EXTERNAL_WALL
                 Return 0.13
             Case ENUMConstructionType.EXTERNAL_WALL_REAR_VENTILATED
@@ -94,8 +94,8 @@ Public Module BelriVanM
     ''' and intermediate floors use the same value as Rsi. Example: an external wall gives Rsi + Rse
     ''' = 0.13 + 0.04 = 0.17.
     ''' </summary>
-    Public Function GetRseValue(pCounstructionType As ENUMConstructionType) As Single
-        Select Case pCounstructionType
+    Public Function GetRseValue(pConstructionType As ENUMConstructionType) As Single
+        Select Case pConstructionType
             Case ENUMConstructionType.EXTERNAL_WALL
                 Return 0.04
             Case ENUMConstructionType.EXTERNAL_WALL_REAR_VENTILATED
