@@ -227,7 +227,7 @@ namespace Rectangulator
 	{
 		/// <summary>
 		/// The polygon takes the caller's buffer as is and frees it on Dispose, so it must come
-		/// from the same allocator Module1.free releases.
+		/// from the same allocator RectangulatorCore.free releases.
 		/// </summary>
 		public unsafe Polygon(int size, float* values)
 		{
@@ -243,19 +243,15 @@ namespace Rectangulator
 		{
 			try
 			{
-				int num = pointList.Count;
+				int count = pointList.Count;
 				// Two floats (x then y) per point, 8 bytes each; 5 points allocate 40 bytes. The
 				// count shift can overflow for very large lists.
-				this._points = (float*)Module1.malloc((uint)(num << 3));
-				int num2 = 0;
-				int i = 0;
-				while (i < num)
+				this._points = (float*)RectangulatorCore.malloc((uint)(count << 3));
+				int slot = 0;
+				for (int i = 0; i < count; i++)
 				{
-					this._points[num2] = pointList[i]._x;
-					num2 = num2 + 1;
-					this._points[num2] = pointList[i]._y;
-					num2 = num2 + 1;
-					i = i + 1;
+					this._points[slot++] = pointList[i]._x;
+					this._points[slot++] = pointList[i]._y;
 				}
 				this._size = pointList.Count;
 			}
@@ -284,7 +280,7 @@ namespace Rectangulator
 
 		private unsafe void __finalize()
 		{
-			Module1.free((void*)this._points);
+			RectangulatorCore.free((void*)this._points);
 		}
 
 		protected virtual unsafe void Dispose(bool disposing)
@@ -293,7 +289,7 @@ namespace Rectangulator
 			// second Dispose frees nothing.
 			if (disposing)
 			{
-				Module1.free((void*)this._points);
+				RectangulatorCore.free((void*)this._points);
 				this._points = null;
 				return;
 			}
@@ -316,8 +312,7 @@ namespace Rectangulator
 		{
 			// An empty polygon sets the error flag instead of creating the native object;
 			// StartSearch then does nothing and GetSolutions returns null.
-			bool flag = poly.Size == 0;
-			if (flag)
+			if (poly.Size == 0)
 			{
 				this._polyError = true;
 			}
@@ -325,27 +320,26 @@ namespace Rectangulator
 			{
 				// The native object is 28 bytes; it is deleted in the finally block only if
 				// construction threw before completing.
-				Rectangulator* ptr = (Rectangulator*)Module1.@new(28U);
-				bool flag2 = false;
+				Rectangulator* ptr = (Rectangulator*)RectangulatorCore.@new(28U);
+				bool constructed = false;
 				Rectangulator* rect;
 				try
 				{
 					if (ptr != null)
 					{
-						rect = Module1.fc(ptr, poly.Size, poly.Points, maxStates);
+						rect = RectangulatorCore.Construct(ptr, poly.Size, poly.Points, maxStates);
 					}
 					else
 					{
 						rect = null;
 					}
-					flag2 = true;
+					constructed = true;
 				}
 				finally
 				{
-					bool flag3 = !flag2;
-					if (flag3)
+					if (!constructed)
 					{
-						Module1.delete((void*)ptr);
+						RectangulatorCore.delete((void*)ptr);
 					}
 				}
 				this._rect = rect;
@@ -358,18 +352,16 @@ namespace Rectangulator
 		/// </summary>
 		public unsafe void StartSearch()
 		{
-			bool flag = this._polyError;
-			if (!flag)
+			if (!this._polyError)
 			{
-				Module1.fd(this._rect);
+				RectangulatorCore.RunSearch(this._rect);
 			}
 		}
 
 		public unsafe List<Solution> GetSolutions()
 		{
-			bool flag = this._polyError;
 			List<Solution> result;
-			if (flag)
+			if (this._polyError)
 			{
 				result = null;
 			}
@@ -377,7 +369,7 @@ namespace Rectangulator
 			{
 				// The solution set sits 12 bytes into the native object; this offset must match
 				// its layout.
-				result = Module1.fl((_SolutionSet*)((byte*)this._rect + 12));
+				result = RectangulatorCore.ToSolutions((_SolutionSet*)((byte*)this._rect + 12));
 			}
 			return result;
 		}

@@ -29,10 +29,10 @@ namespace Rectangulator
     }
 
     /// <summary>
-    /// The core the wrapper in _gsl.cs calls: memory, and the constructor (fc), search (fd) and
-    /// result conversion (fl) of a Rectangulator.
+    /// The core the wrapper in Rectangulate.cs calls: memory, and the constructor, search and
+    /// result conversion of a Rectangulator.
     /// </summary>
-    internal static unsafe class Module1
+    internal static unsafe class RectangulatorCore
     {
         internal static void* malloc(uint size) { return (void*)Marshal.AllocHGlobal((int)size); }
 
@@ -42,7 +42,7 @@ namespace Rectangulator
 
         internal static void delete(void* block) { free(block); }
 
-        internal static Rectangulator* fc(Rectangulator* self, int nPoints, float* points, int maxStates)
+        internal static Rectangulator* Construct(Rectangulator* self, int nPoints, float* points, int maxStates)
         {
             self->nPoints = nPoints;
             self->points = points;
@@ -55,7 +55,7 @@ namespace Rectangulator
         /// <summary>
         /// Searches the decompositions of the polygon and keeps them in the solution set.
         /// </summary>
-        internal static void fd(Rectangulator* self)
+        internal static void RunSearch(Rectangulator* self)
         {
             List<double[]> corners = new List<double[]>();
             for (int i = 0; i < self->nPoints; i++)
@@ -70,7 +70,7 @@ namespace Rectangulator
             self->solutions.solutions = GCHandle.ToIntPtr(GCHandle.Alloc(search.Solutions));
         }
 
-        internal static List<Solution> fl(_SolutionSet* set)
+        internal static List<Solution> ToSolutions(_SolutionSet* set)
         {
             List<Solution> result = new List<Solution>();
             if (set->solutions == IntPtr.Zero)
