@@ -2,17 +2,14 @@ using System.Collections.Generic;
 using System.Drawing;
 using SharpGL;
 using SharpGL.Enumerations;
-using System.Runtime.InteropServices;  //平台调用服务的命名空间
 using System.Windows.Media.Media3D;
-using NorriRio;
 
 namespace NorriRio
 {
     /// <summary>
-    /// 人造的面对象
-    /// 用于一个必须是一整片面来处理的情况
-    /// 对于复杂的导入模型来说不合适，因为微小的减法重叠可能就会导致模型不美观
-    /// 当然我们也可以分开每一个三角面
+    /// A face built as one whole piece, for surfaces that must be handled as a single face. It does
+    /// not suit complex imported models, where tiny overlaps of subtractions can spoil the look;
+    /// there each triangle can be kept apart instead.
     /// </summary>
     public class Face : SceneElement
     {
@@ -47,7 +44,7 @@ namespace NorriRio
                 Triangles.Add(points);
             }
 
-            // 幾何形状のフレーム
+            // The frame of the shape
             Contours = new List<Point3DCollection>();
 
             // Transform point coordinates
@@ -83,7 +80,7 @@ namespace NorriRio
         }
 
         /// <summary>
-        /// Internel method to draw the face
+        /// Internal method to draw the face
         /// </summary>
         /// <param name="GL">OpenGL Context</param>
         internal void DrawFace(OpenGL GL, Color color, bool reverse = false)
@@ -145,7 +142,7 @@ namespace NorriRio
         /// Draw method (will call inner method)
         /// </summary>
         /// <param name="GL">OpenGL device</param>
-        /// <param name="alpha">neccessary alpha</param>
+        /// <param name="alpha">necessary alpha</param>
         internal override void Draw(OpenGL GL, int alpha = -1, bool reverse = false)
         {
             if (alpha < 0)

@@ -112,14 +112,14 @@ namespace NorriRio
         this.ResetViewParams();
       // When the view is taller than wide, the angle narrows to atan(aspect * tan(angle)) so the
       // fit follows the narrower width.
-      double val1 = 0.3926990032196045;
+      double halfAngle = PiOver4 / 2;
       if (this.viewAspect < 1.0)
-        val1 = Math.Atan(this.viewAspect * Math.Tan(val1));
+        halfAngle = Math.Atan(this.viewAspect * Math.Tan(halfAngle));
       // This keeps the view direction and sets the eye distance to Radius / sin(angle), where a
       // sphere of that radius just fits.
-      Vector3D vector3D = new Vector3D(this.eyeOffset.X, this.eyeOffset.Y, this.eyeOffset.Z);
-      vector3D.Normalize();
-      Vector3D vector = vector3D * (this.glScene.Radius / Math.Sin(val1));
+      Vector3D direction = new Vector3D(this.eyeOffset.X, this.eyeOffset.Y, this.eyeOffset.Z);
+      direction.Normalize();
+      Vector3D vector = direction * (this.glScene.Radius / Math.Sin(halfAngle));
       this.eyeOffset.X = (float) vector.X;
       this.eyeOffset.Y = (float) vector.Y;
       this.eyeOffset.Z = (float) vector.Z;
@@ -150,26 +150,26 @@ namespace NorriRio
     /// </summary>
     public void RotateTo(Vector3D viewVector, int animFPS = 0)
     {
-      float angle1 = this.FixAngle360(this.angleX);
-      float angle2 = this.FixAngle360(this.angleY);
-      float angle3 = this.FixAngle360((float) Vector.AngleBetween(new Vector(viewVector.X, viewVector.Y), new Vector(0.0, 1.0)) + 180f);
+      float fromX = this.FixAngle360(this.angleX);
+      float fromY = this.FixAngle360(this.angleY);
+      float toX = this.FixAngle360((float) Vector.AngleBetween(new Vector(viewVector.X, viewVector.Y), new Vector(0.0, 1.0)) + 180f);
       // viewVector.Z must lie in [-1, 1], so the vector should be unit length; otherwise the
       // square root is NaN.
-      float angle4 = this.FixAngle360(-1f * (float) Vector.AngleBetween(new Vector(viewVector.Z, -Math.Sqrt(1.0 - Math.Pow(viewVector.Z, 2.0))), new Vector(1.0, 0.0)));
+      float toY = this.FixAngle360(-1f * (float) Vector.AngleBetween(new Vector(viewVector.Z, -Math.Sqrt(1.0 - Math.Pow(viewVector.Z, 2.0))), new Vector(1.0, 0.0)));
       // Differences are wrapped to [-180, 180) so the turn takes the short way, e.g. from 350 to
       // 10 degrees gives +20, not -340.
-      float num1 = this.FixAngle180(angle3 - angle1);
-      float num2 = this.FixAngle180(angle4 - angle2);
+      float deltaX = this.FixAngle180(toX - fromX);
+      float deltaY = this.FixAngle180(toY - fromY);
       // The step count is the larger difference in whole degrees: 90 and 30 give 90 steps of 1 and
       // 1/3 degree. Under one degree, no steps run.
-      int num3 = Math.Max((int) Math.Abs(num1), (int) Math.Abs(num2));
+      int steps = Math.Max((int) Math.Abs(deltaX), (int) Math.Abs(deltaY));
       if (animFPS > 0)
       {
         long ticks = DateTime.Now.Ticks;
-        for (int index = 0; index < num3; ++index)
+        for (int index = 0; index < steps; ++index)
         {
-          this.angleX += num1 / (float) num3;
-          this.angleY += num2 / (float) num3;
+          this.angleX += deltaX / steps;
+          this.angleY += deltaY / steps;
           // Refresh paints the GL control at once; an Invalidate would wait for the loop to end.
           this.glCGeo.Refresh();
           DateTime now;
@@ -181,8 +181,8 @@ namespace NorriRio
           ticks = DateTime.Now.Ticks;
         }
       }
-      this.angleX = this.FixAngle360(angle3);
-      this.angleY = this.FixAngle360(angle4);
+      this.angleX = this.FixAngle360(toX);
+      this.angleY = this.FixAngle360(toY);
       this.ZoomExtents(false);
     }
 
@@ -191,12 +191,11 @@ namespace NorriRio
     /// </summary>
     private float FixAngle180(float angle)
     {
-      float num;
-      for (num = angle; (double) num >= 180.0; num -= 360f)
-        ;
-      for (; (double) num < -180.0; num += 360f)
-        ;
-      return num;
+      while (angle >= 180f)
+        angle -= 360f;
+      while (angle < -180f)
+        angle += 360f;
+      return angle;
     }
 
     /// <summary>
@@ -204,12 +203,11 @@ namespace NorriRio
     /// </summary>
     private float FixAngle360(float angle)
     {
-      float num;
-      for (num = angle; (double) num >= 360.0; num -= 360f)
-        ;
-      for (; (double) num < 0.0; num += 360f)
-        ;
-      return num;
+      while (angle >= 360f)
+        angle -= 360f;
+      while (angle < 0f)
+        angle += 360f;
+      return angle;
     }
 
     /// <summary>
@@ -275,7 +273,7 @@ namespace NorriRio
       this.Resize -= new EventHandler(this.GLGeoControl_Resize);
       this.InitializeComponent();
       this.glCGeo.Size = this.Size;
-      this.glCGeo.Parent = (Control) this;
+      this.glCGeo.Parent = this;
       this.glCGeo.Dock = DockStyle.Fill;
       this.glCGeo.RenderContextType = RenderContextType.NativeWindow;
       this.glCGeo.MouseWheel += new MouseEventHandler(this.glCGeo_MouseWheel);
@@ -423,19 +421,19 @@ namespace NorriRio
     /// </summary>
     private static float[] CreatePerspectiveFieldOfView(float fovy, float aspect, float zNear, float zFar)
     {
-      if ((double) fovy <= 0.0 || (double) fovy > Math.PI)
+      if (fovy <= 0.0 || fovy > Math.PI)
         throw new ArgumentOutOfRangeException(nameof (fovy));
-      if ((double) aspect <= 0.0)
+      if (aspect <= 0.0)
         throw new ArgumentOutOfRangeException(nameof (aspect));
-      if ((double) zNear <= 0.0)
+      if (zNear <= 0.0)
         throw new ArgumentOutOfRangeException(nameof (zNear));
-      if ((double) zFar <= 0.0)
+      if (zFar <= 0.0)
         throw new ArgumentOutOfRangeException(nameof (zFar));
-      float num1 = zNear * (float) Math.Tan(0.5 * (double) fovy);
-      float num2 = -num1;
-      float left = num2 * aspect;
-      float right = num1 * aspect;
-      return GLGeoControl.CreatePerspectiveOffCenter(left, right, num2, num1, zNear, zFar);
+      float top = zNear * (float) Math.Tan(0.5 * fovy);
+      float bottom = -top;
+      float left = bottom * aspect;
+      float right = top * aspect;
+      return GLGeoControl.CreatePerspectiveOffCenter(left, right, bottom, top, zNear, zFar);
     }
 
     /// <summary>
@@ -444,11 +442,11 @@ namespace NorriRio
     /// </summary>
     public static float[] CreatePerspectiveOffCenter(float left, float right, float bottom, float top, float zNear, float zFar)
     {
-      if ((double) zNear <= 0.0)
+      if (zNear <= 0.0)
         throw new ArgumentOutOfRangeException(nameof (zNear));
-      if ((double) zFar <= 0.0)
+      if (zFar <= 0.0)
         throw new ArgumentOutOfRangeException(nameof (zFar));
-      if ((double) zNear >= (double) zFar)
+      if (zNear >= zFar)
         throw new ArgumentOutOfRangeException(nameof (zNear));
       return new float[16]
       {
@@ -477,29 +475,29 @@ namespace NorriRio
     /// </summary>
     public static float[] LookAt(Vector3D eye, Vector3D target, Vector3D up)
     {
-      Vector3D vector3D1 = eye - target;
-      vector3D1.Normalize();
-      Vector3D vector3D2 = Vector3D.CrossProduct(up, vector3D1);
-      vector3D2.Normalize();
-      Vector3D vector3D3 = Vector3D.CrossProduct(vector3D1, vector3D2);
-      vector3D3.Normalize();
+      Vector3D forward = eye - target;
+      forward.Normalize();
+      Vector3D side = Vector3D.CrossProduct(up, forward);
+      side.Normalize();
+      Vector3D cameraUpAxis = Vector3D.CrossProduct(forward, side);
+      cameraUpAxis.Normalize();
       return new float[16]
       {
-        (float) vector3D2.X,
-        (float) vector3D3.X,
-        (float) vector3D1.X,
+        (float) side.X,
+        (float) cameraUpAxis.X,
+        (float) forward.X,
         0.0f,
-        (float) vector3D2.Y,
-        (float) vector3D3.Y,
-        (float) vector3D1.Y,
+        (float) side.Y,
+        (float) cameraUpAxis.Y,
+        (float) forward.Y,
         0.0f,
-        (float) vector3D2.Z,
-        (float) vector3D3.Z,
-        (float) vector3D1.Z,
+        (float) side.Z,
+        (float) cameraUpAxis.Z,
+        (float) forward.Z,
         0.0f,
-        (float) -(vector3D2.X * eye.X + vector3D2.Y * eye.Y + vector3D2.Z * eye.Z),
-        (float) -(vector3D3.X * eye.X + vector3D3.Y * eye.Y + vector3D3.Z * eye.Z),
-        (float) -(vector3D1.X * eye.X + vector3D1.Y * eye.Y + vector3D1.Z * eye.Z),
+        (float) -(side.X * eye.X + side.Y * eye.Y + side.Z * eye.Z),
+        (float) -(cameraUpAxis.X * eye.X + cameraUpAxis.Y * eye.Y + cameraUpAxis.Z * eye.Z),
+        (float) -(forward.X * eye.X + forward.Y * eye.Y + forward.Z * eye.Z),
         1f
       };
     }
@@ -548,7 +546,7 @@ namespace NorriRio
       this.glCGeo.MouseMove += new MouseEventHandler(this.glCGeo_MouseMove);
       this.glCGeo.MouseUp += new MouseEventHandler(this.glCGeo_MouseUp);
       this.glCGeo.Resize += new EventHandler(this.glCGeo_Resize);
-      this.Controls.Add((Control) this.glCGeo);
+      this.Controls.Add(this.glCGeo);
       this.ForeColor = Color.White;
       this.Name = "GLGeoControl";
       this.Load += new EventHandler(this.GLGeoControl_Load);

@@ -47,23 +47,23 @@ namespace NorriRio
 
     private SceneElement GetElementFromGeoProperty(GeometryDataSet.GeoPropertiesRow geoRow)
     {
-      List<Point3DCollection> point3DCollectionList1 = new List<Point3DCollection>();
+      List<Point3DCollection> triangles = new List<Point3DCollection>();
       if (!geoRow.IsTriangs3DNull())
       {
         ArrayList arrayList = this.geo.DeSerializePoint3DCollectionArrayList(geoRow.Triangs3D);
         for (int index = 0; index < arrayList.Count; ++index)
-          point3DCollectionList1.Add((Point3DCollection) arrayList[index]);
+          triangles.Add((Point3DCollection) arrayList[index]);
       }
-      List<Point3DCollection> point3DCollectionList2 = new List<Point3DCollection>();
+      List<Point3DCollection> contours = new List<Point3DCollection>();
       if (!geoRow.IsPoints3DNull())
       {
         ArrayList arrayList = this.geo.DeSerializePoint3DCollectionArrayList(geoRow.Points3D);
         for (int index = 0; index < arrayList.Count; ++index)
-          point3DCollectionList2.Add((Point3DCollection) arrayList[index]);
+          contours.Add((Point3DCollection) arrayList[index]);
       }
       // The color's alpha decides whether Scene draws the face in the solid or the translucent
       // pass.
-      Face face = new Face(point3DCollectionList1, point3DCollectionList2, Color.FromArgb(geoRow.Color), Vector3D.Parse(geoRow.NormalVector));
+      Face face = new Face(triangles, contours, Color.FromArgb(geoRow.Color), Vector3D.Parse(geoRow.NormalVector));
       // Hidden faces are also left out of the scene's extents and radius.
       face.IsEnabled = geoRow.Is3DVisible;
       return face;

@@ -97,8 +97,8 @@ namespace NorriRio
           {
             if (alphaReverse)
             {
-              double num = (double)element.Color.A / (double)byte.MaxValue;
-              alpha = (int)Math.Round((num - alphaFactor * num) / (1.0 - alphaFactor * num) * (double)byte.MaxValue, 0);
+              double elementAlpha = element.Color.A / (double)byte.MaxValue;
+              alpha = (int)Math.Round((elementAlpha - alphaFactor * elementAlpha) / (1.0 - alphaFactor * elementAlpha) * byte.MaxValue, 0);
             }
             else
               alpha = (int)Math.Round(element.Color.A * alphaFactor, 0);
@@ -108,18 +108,12 @@ namespace NorriRio
             case RenderMode.SolidOnly:
               // The split is on the element's own alpha, not the drawn one: 250 and above is
               // solid, below is translucent.
-              if ((int)element.Color.A >= this.AlphaSolidLimit)
-              {
+              if (element.Color.A >= this.AlphaSolidLimit)
                 element.Draw(GL, alpha, false);
-                break;
-              }
               break;
             case RenderMode.TranslucentOnly:
-              if ((int)element.Color.A < this.AlphaSolidLimit)
-              {
+              if (element.Color.A < this.AlphaSolidLimit)
                 element.Draw(GL, alpha, false);
-                break;
-              }
               break;
             case RenderMode.RenderAll:
               // Each element is drawn twice here, the second time with reverse set.
